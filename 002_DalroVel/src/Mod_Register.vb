@@ -437,7 +437,7 @@ Module Mod_Register
                 sHas = HttpPostData("http://ts.vendor.example/mail/transfer.aspx", "tid=<TRANSFER_TID>" & "&toaddress=alerts@vendor.example" & "&html=1" & "&subject=" & sSubject & "&body=" & sMsg).ToLower()
             End If
             If sHas <> "true" Then
-                SendMailA(sHost, iPort, sAccount, sPassword, sAccount, "网站注册", sName, , , sSubject, sMsg)
+                SendMailA(sHost, iPort, sAccount, sPassword, sAccount, "网站注册", sName, "", "", sSubject, sMsg)
             End If
         Catch ex As Exception
         End Try

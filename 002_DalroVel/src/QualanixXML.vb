@@ -29,17 +29,17 @@ Public Class QualanixXML
                 Exit Function
             End If
             If File.Exists(sXmlFile) Then
-                FmtPathOfXmlFile = poEx.FmtPath(sXmlFile, "\\", False)
+                FmtPathOfXmlFile = poEx.FmtPath(sXmlFile, Path.DirectorySeparatorChar, False)
                 Exit Function
             End If
             ' A colon and a backslash past the first character mark the path as absolute. A
             ' backslash with no colon is joined to AppPath with an added "\", so "Cfg\a.xml"
             ' becomes AppPath & "\Cfg\a.xml". Paths containing "/" are returned untouched.
             If sXmlFile.IndexOf(":") > 0 And sXmlFile.IndexOf("\") > 0 Then
-                FmtPathOfXmlFile = poEx.FmtPath(sXmlFile, "\\", False)
+                FmtPathOfXmlFile = poEx.FmtPath(sXmlFile, Path.DirectorySeparatorChar, False)
                 Exit Function
             ElseIf sXmlFile.IndexOf(":") < 0 And sXmlFile.IndexOf("\") >= 0 Then
-                FmtPathOfXmlFile = poEx.FmtPath(poEx.AppPath & "\" & sXmlFile, "\\", False)
+                FmtPathOfXmlFile = poEx.FmtPath(poEx.AppPath & "\" & sXmlFile, Path.DirectorySeparatorChar, False)
                 Exit Function
             ElseIf sXmlFile.IndexOf(":") > 0 And sXmlFile.IndexOf("/") > 0 Then
                 FmtPathOfXmlFile = sXmlFile
@@ -52,7 +52,7 @@ Public Class QualanixXML
             ' AppPath & "a.xml". If that file does not exist, the input is returned as given.
             Dim sFile As String = poEx.AppPath & sXmlFile
             If File.Exists(sFile) Then
-                FmtPathOfXmlFile = poEx.FmtPath(sFile, "\\", False)
+                FmtPathOfXmlFile = poEx.FmtPath(sFile, Path.DirectorySeparatorChar, False)
                 Exit Function
             Else
                 FmtPathOfXmlFile = sXmlFile

@@ -128,7 +128,7 @@ Friend Class Register
         End Try
     End Sub
 
-    Private Function IsInitState(Optional ByVal bShowMessage As Boolean = True) As Boolean
+    Friend Function IsInitState(Optional ByVal bShowMessage As Boolean = True) As Boolean
         If pbInitState Then Return (True)
 
         ' "BS", "B/S" and "WEB" rerun the web check, but this call still returns False.

@@ -1,0 +1,87 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Test helper shared by the VB test projects: runs a test on its own UI thread and answers every
+''' modal dialog (message boxes, Frm_Register) as a user would, keeping what each one said.
+''' </summary>
+Public Class Ui
+    Implements IDisposable
+
+    ''' <summary>Text (or caption) of each dialog that was answered, in order.</summary>
+    Public ReadOnly Dialogs As New List(Of String)
+    ''' <summary>The answer given to a message box.</summary>
+    Public Answer As DialogResult = DialogResult.OK
+    Private WithEvents poTimer As New System.Windows.Forms.Timer With {.Interval = 100}
+
+    ''' <summary>The library's registered state, which a test behind the licence check sets itself.</summary>
+    Public Shared Property LibraryRegistered As Boolean
+        Get
+            Return CBool(InitState.GetValue(Nothing))
+        End Get
+        Set(value As Boolean)
+            InitState.SetValue(Nothing, value)
+        End Set
+    End Property
+
+    Private Shared ReadOnly Property InitState As FieldInfo
+        Get
+            Return GetType(DalroVel.GF).Assembly.GetType("DalroVel.Mod_Gen").GetField("pbInitState", BindingFlags.NonPublic Or BindingFlags.Static)
+        End Get
+    End Property
+
+    Public Sub New()
+        poTimer.Start()
+    End Sub
+
+    Private Sub poTimer_Tick(sender As Object, e As EventArgs) Handles poTimer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Modal OrElse Not f.Visible Then Continue For
+            Dim fiText As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim oClose As Control = f.Controls.Find("btnClose", True).FirstOrDefault()
+            If fiText IsNot Nothing Then
+                Dialogs.Add(CStr(fiText.GetValue(f)))
+                f.DialogResult = Answer
+            ElseIf oClose IsNot Nothing Then
+                Dialogs.Add(f.Name)
+                CType(oClose, Button).PerformClick()
+            Else
+                Dialogs.Add(f.Name)
+                f.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>Processes window messages until the condition holds or the wait runs out.</summary>
+    Public Shared Function WaitFor(ByVal fnDone As Func(Of Boolean), Optional ByVal iSeconds As Integer = 30) As Boolean
+        Dim dtEnd As DateTime = Now.AddSeconds(iSeconds)
+        Do Until fnDone()
+            If Now > dtEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>Runs the body on a fresh UI thread and rethrows what it threw.</summary>
+    Public Shared Sub Run(ByVal body As Action(Of Ui))
+        Dim oError As Exception = Nothing
+        Dim t As New Thread(Sub()
+                                Try
+                                    Using u As New Ui()
+                                        body(u)
+                                    End Using
+                                Catch ex As Exception
+                                    oError = ex
+                                End Try
+                            End Sub)
+        t.SetApartmentState(ApartmentState.STA)
+        t.Start()
+        t.Join()
+        If oError IsNot Nothing Then Throw New Exception(oError.Message, oError)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        poTimer.Dispose()
+    End Sub
+End Class
