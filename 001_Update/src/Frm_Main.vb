@@ -53,6 +53,10 @@ Public Class Frm_Main
 
     '加载窗体
     Private Sub Frm_Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        'Mono 重建窗口句柄（ShowInTaskbar 改变后 Show）时会再次引发 Load，只执行第一次
+        Static bLoading As Boolean
+        If bLoading Then Exit Sub
+        bLoading = True
         Try
             '先隐藏窗体
             Me.WindowState = FormWindowState.Minimized

@@ -1,17 +1,23 @@
 Imports System.Reflection
 Imports System.Threading
+Imports HarmonyLib
 
 ''' <summary>
 ''' Test helper shared by the VB test projects: runs a test on its own UI thread and answers every
-''' modal dialog (message boxes, Frm_Register) as a user would, keeping what each one said.
+''' modal dialog (message boxes, Frm_Register, the folder browser) as a user would, keeping what
+''' each one said.
 ''' </summary>
 Public Class Ui
     Implements IDisposable
 
-    ''' <summary>Text (or caption) of each dialog that was answered, in order.</summary>
+    ''' <summary>Text (or form name) of each dialog that was answered, in order.</summary>
     Public ReadOnly Dialogs As New List(Of String)
     ''' <summary>The answer given to a message box.</summary>
     Public Answer As DialogResult = DialogResult.OK
+    ''' <summary>The folder a folder browser dialog is given, as a user would choose it.</summary>
+    Public FolderToChoose As String = ""
+    ''' <summary>Each link (URL or mailto:) the code asked the desktop to open.</summary>
+    Public Shared ReadOnly Opened As New List(Of String)
     Private WithEvents poTimer As New System.Windows.Forms.Timer With {.Interval = 100}
 
     ''' <summary>The library's registered state, which a test behind the licence check sets itself.</summary>
@@ -30,6 +36,25 @@ Public Class Ui
         End Get
     End Property
 
+    Shared Sub New()
+        Dim oHarmony As New Harmony("backend.tests.ui")
+        oHarmony.Patch(GetType(Process).GetMethod("StartWithShellExecuteEx", BindingFlags.NonPublic Or BindingFlags.Instance),
+                       New HarmonyMethod(GetType(Ui).GetMethod("OpenLink", BindingFlags.NonPublic Or BindingFlags.Static)))
+    End Sub
+
+    ''' <summary>
+    ''' Debian's Mono 6.8 can't hand a link to xdg-open (see README), so a link that the code opens
+    ''' through the shell is recorded here instead; programs and files start as usual.
+    ''' </summary>
+    Private Shared Function OpenLink(ByVal startInfo As ProcessStartInfo, ByRef __result As Boolean) As Boolean
+        If Not startInfo.FileName.Contains(":") OrElse File.Exists(startInfo.FileName) Then Return True
+        SyncLock Opened
+            Opened.Add(startInfo.FileName)
+        End SyncLock
+        __result = True
+        Return False
+    End Function
+
     Public Sub New()
         poTimer.Start()
     End Sub
@@ -38,10 +63,15 @@ Public Class Ui
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Modal OrElse Not f.Visible Then Continue For
             Dim fiText As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Dim fiOwner As FieldInfo = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
             Dim oClose As Control = f.Controls.Find("btnClose", True).FirstOrDefault()
             If fiText IsNot Nothing Then
                 Dialogs.Add(CStr(fiText.GetValue(f)))
                 f.DialogResult = Answer
+            ElseIf fiOwner IsNot Nothing AndAlso TypeOf fiOwner.GetValue(f) Is FolderBrowserDialog Then
+                Dialogs.Add(f.Text)
+                CType(fiOwner.GetValue(f), FolderBrowserDialog).SelectedPath = FolderToChoose
+                f.DialogResult = DialogResult.OK
             ElseIf oClose IsNot Nothing Then
                 Dialogs.Add(f.Name)
                 CType(oClose, Button).PerformClick()
