@@ -6,7 +6,8 @@ cd "$(dirname "$0")"
 dotnet build Backend.slnx -nologo -v q || exit 1
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all PATH="$PWD/stubs/bin:$PATH"
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" */tests/bin/Debug/net48/*.Tests.dll -noshadow -parallel none 2>&1 | tee /tmp/backend-tests.log
+tests=$(for p in */tests/*.Tests.??proj; do n=$(basename "${p%.*}"); echo "$(dirname "$p")/bin/Debug/net48/$n.dll"; done)
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" $tests -noshadow -parallel none 2>&1 | tee /tmp/backend-tests.log
 rc=$?
 awk '/Total: +[0-9]+, Errors/ && !/GRAND/ { gsub(/,/, ""); t += $3; e += $5; f += $7; s += $9 }
      END { printf "%d passed, %d failed\n", t - e - f - s, e + f; exit (e + f > 0 || t == 0) }' /tmp/backend-tests.log || rc=1

@@ -305,7 +305,7 @@ namespace RenmeBex
                     //获取配置信息保存类
                     FileIniDataParser parser = new FileIniDataParser();
                     //读取Config.ini文件的内容
-                    IniData oData = parser.ReadFile(psConfigFile);
+                    IniData oData = parser.ReadFile(psConfigFile, System.Text.Encoding.UTF8);//与 WriteConfig 写入的编码一致
                     //获取[qualanix]下面的配置值
                     string sSuplier = oData["qualanix"]["suplier"];
                     //将获取到的值显示在页面文本框中
