@@ -56,29 +56,24 @@ Public Class LibraryTests
 
     <Fact>
     Public Sub GF_BehindTheCheck_HandsOnToTheLibrary()
-        Ui.Run(Sub(u)
+        Ui.RunRegistered(Sub(u)
                    Dim gen As New GF(-65536, "")
-                   Ui.LibraryRegistered = True
-                   Try
-                       Dim sEn As String = gen.EnDes("铺货 text", "Key12345")
-                       Assert.NotEqual("铺货 text", sEn)
-                       Assert.Equal("铺货 text", gen.DeDes(sEn, "Key12345"))
-                       Assert.Equal("http://h/a?x=1&y=2", gen.UrlAddParameter("http://h/a?x=1", "y=2"))
-                       Assert.Equal("http://h/a?y=2", gen.UrlAddParameter("http://h/a", "y=2"))
+                   Dim sEn As String = gen.EnDes("铺货 text", "Key12345")
+                   Assert.NotEqual("铺货 text", sEn)
+                   Assert.Equal("铺货 text", gen.DeDes(sEn, "Key12345"))
+                   Assert.Equal("http://h/a?x=1&y=2", gen.UrlAddParameter("http://h/a?x=1", "y=2"))
+                   Assert.Equal("http://h/a?y=2", gen.UrlAddParameter("http://h/a", "y=2"))
 
-                       Dim sKey As String = "HKEY_CURRENT_USER\Software\DalroVelTests\" & Guid.NewGuid().ToString("N")
-                       Assert.Equal("C:\dflt", gen.GetRegistryValue(sKey, "InstallPath", "C:\dflt"))
-                       Microsoft.Win32.Registry.SetValue(sKey, "InstallPath", "/opt/app")
-                       Assert.Equal("/opt/app", gen.GetRegistryValue(sKey, "InstallPath", "C:\dflt"))
+                   Dim sKey As String = "HKEY_CURRENT_USER\Software\DalroVelTests\" & Guid.NewGuid().ToString("N")
+                   Assert.Equal("C:\dflt", gen.GetRegistryValue(sKey, "InstallPath", "C:\dflt"))
+                   Microsoft.Win32.Registry.SetValue(sKey, "InstallPath", "/opt/app")
+                   Assert.Equal("/opt/app", gen.GetRegistryValue(sKey, "InstallPath", "C:\dflt"))
 
-                       Using srv As New EchoServer()
-                           Assert.Equal("GET /p?a=1&t=2", gen.HttpGetData(srv.Url & "p?a=1", "t=2"))
-                           Assert.Equal("POST /p code=1&sn=名", gen.HttpPostData(srv.Url & "p", "code=1&sn=名"))
-                       End Using
-                       Assert.Empty(u.Dialogs.Skip(2))
-                   Finally
-                       Ui.LibraryRegistered = False
-                   End Try
+                   Using srv As New EchoServer()
+                       Assert.Equal("GET /p?a=1&t=2", gen.HttpGetData(srv.Url & "p?a=1", "t=2"))
+                       Assert.Equal("POST /p code=1&sn=名", gen.HttpPostData(srv.Url & "p", "code=1&sn=名"))
+                   End Using
+                   Assert.Empty(u.Dialogs.Skip(2))
                End Sub)
     End Sub
 

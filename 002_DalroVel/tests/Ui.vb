@@ -93,22 +93,51 @@ Public Class Ui
         Return True
     End Function
 
-    ''' <summary>Runs the body on a fresh UI thread and rethrows what it threw.</summary>
+    Private Shared ReadOnly poWork As New System.Collections.Concurrent.BlockingCollection(Of Action)
+    Private Shared poThread As Thread
+
+    ''' <summary>
+    ''' Runs the body on the one UI thread of the tests and rethrows what it threw. One thread for
+    ''' all: Mono's WinForms synchronization context posts to the thread that first used it.
+    ''' </summary>
     Public Shared Sub Run(ByVal body As Action(Of Ui))
         Dim oError As Exception = Nothing
-        Dim t As New Thread(Sub()
-                                Try
-                                    Using u As New Ui()
-                                        body(u)
-                                    End Using
-                                Catch ex As Exception
-                                    oError = ex
-                                End Try
-                            End Sub)
-        t.SetApartmentState(ApartmentState.STA)
-        t.Start()
-        t.Join()
+        Dim oDone As New ManualResetEventSlim()
+        SyncLock poWork
+            If poThread Is Nothing Then
+                poThread = New Thread(Sub()
+                                          For Each a As Action In poWork.GetConsumingEnumerable()
+                                              a()
+                                          Next
+                                      End Sub) With {.IsBackground = True}
+                poThread.SetApartmentState(ApartmentState.STA)
+                poThread.Start()
+            End If
+        End SyncLock
+        poWork.Add(Sub()
+                       Try
+                           Using u As New Ui()
+                               body(u)
+                           End Using
+                       Catch ex As Exception
+                           oError = ex
+                       End Try
+                       oDone.Set()
+                   End Sub)
+        oDone.Wait()
         If oError IsNot Nothing Then Throw New Exception(oError.Message, oError)
+    End Sub
+
+    ''' <summary>Runs the body as Run does, with the library's registered state set for it.</summary>
+    Public Shared Sub RunRegistered(ByVal body As Action(Of Ui))
+        Run(Sub(u)
+                LibraryRegistered = True
+                Try
+                    body(u)
+                Finally
+                    LibraryRegistered = False
+                End Try
+            End Sub)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -43,40 +43,34 @@ Public Class MultiWeChatTests
 
     <Fact>
     Public Sub M1_StartUp_CreatesOrReadsTheConfig_UpdatesWhenTheServedVersionDiffers()
-        Ui.Run(Sub(u)
-                   Ui.LibraryRegistered = True
-                   Try
-                       Dim sDir As String = Folder()
-                       Using f As MainForm = Open(u)
-                           Assert.Equal("3", XDocument.Load(Path.Combine(sDir, "MultiWeChat.config")).Root.Element("OpenNum").Value)
-                           Assert.Equal(3D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
-                       End Using
-                       Folder("2")
-                       Using f As MainForm = Open(u)
-                           Assert.Equal(2D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
-                           Assert.Equal("只开两个", Find(Of Label)(f, "lblTips").Text)
-                           Assert.Equal(psBuyUrl, Field(f, "psBuyUrl").GetValue(f))
-                           Assert.Equal("http://127.0.0.1:8702/sls/key.aspx", Field(f, "psSlsUrl").GetValue(f))
-                           Assert.False(CBool(Field(f, "pbRegister").GetValue(f)))
-                       End Using
-                       sDir = Folder("2")
-                       File.WriteAllText(Path.Combine(sDir, "Config.cfg"), "<Config><Update><Version>1.0.0</Version>" &
-                           "<NewUpdateConfigFile>http://127.0.0.1:8701/Update.xml</NewUpdateConfigFile></Update></Config>")
-                       File.Copy(Path.Combine(sDir, "MultiApp.cmd"), Path.Combine(sDir, "Update.exe"))
-                       Using f As MainForm = Open(u)
-                           Assert.True(Ui.WaitFor(Function() f.IsDisposed OrElse Not f.Visible))
-                       End Using
-                       Assert.True(Ui.WaitFor(Function() Starts(sDir).Length = 1))
-                   Finally
-                       Ui.LibraryRegistered = False
-                   End Try
+        Ui.RunRegistered(Sub(u)
+                   Dim sDir As String = Folder()
+                   Using f As MainForm = Open(u)
+                       Assert.Equal("3", XDocument.Load(Path.Combine(sDir, "MultiWeChat.config")).Root.Element("OpenNum").Value)
+                       Assert.Equal(3D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
+                   End Using
+                   Folder("2")
+                   Using f As MainForm = Open(u)
+                       Assert.Equal(2D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
+                       Assert.Equal("只开两个", Find(Of Label)(f, "lblTips").Text)
+                       Assert.Equal(psBuyUrl, Field(f, "psBuyUrl").GetValue(f))
+                       Assert.Equal("http://127.0.0.1:8702/sls/key.aspx", Field(f, "psSlsUrl").GetValue(f))
+                       Assert.False(CBool(Field(f, "pbRegister").GetValue(f)))
+                   End Using
+                   sDir = Folder("2")
+                   File.WriteAllText(Path.Combine(sDir, "Config.cfg"), "<Config><Update><Version>1.0.0</Version>" &
+                       "<NewUpdateConfigFile>http://127.0.0.1:8701/Update.xml</NewUpdateConfigFile></Update></Config>")
+                   File.Copy(Path.Combine(sDir, "MultiApp.cmd"), Path.Combine(sDir, "Update.exe"))
+                   Using f As MainForm = Open(u)
+                       Assert.True(Ui.WaitFor(Function() f.IsDisposed OrElse Not f.Visible))
+                   End Using
+                   Assert.True(Ui.WaitFor(Function() Starts(sDir).Length = 1))
                End Sub)
     End Sub
 
     <Fact>
     Public Sub M2_OpenInstances_RefusedWithoutLicence_StartsMultiAppBehindIt()
-        Ui.Run(Sub(u)
-                   Ui.LibraryRegistered = True
+        Ui.RunRegistered(Sub(u)
                    Dim sKey As String = "HKEY_CURRENT_USER\Software\Tencent\WeChat"
                    Try
                        Dim sDir As String = Folder("2")
@@ -102,7 +96,6 @@ Public Class MultiWeChatTests
                                      String.Format(sArgs, "/opt/wechat"), String.Format(sArgs, "/opt/wechat")}, Starts(sDir))
                    Finally
                        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Tencent\WeChat", False)
-                       Ui.LibraryRegistered = False
                    End Try
                End Sub)
     End Sub
@@ -124,30 +117,25 @@ Public Class MultiWeChatTests
 
     <Fact>
     Public Sub M4_BuyLinkOpensBuyUrlWithTheEncryptedCodeAndSerial_NotANonWebUrl()
-        Ui.Run(Sub(u)
-                   Ui.LibraryRegistered = True
-                   Try
-                       Folder("2")
-                       Using f As MainForm = Open(u)
-                           Ui.Opened.Clear()
-                           Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
-                           Dim gen As DalroVel.GF = CType(Field(f, "gen").GetValue(f), DalroVel.GF)
-                           Dim sPwd As String = CStr(Field(f, "psPwd").GetValue(f))
-                           Dim sUrl As New Uri(Ui.Opened.Single())
-                           Dim aQuery As String() = sUrl.Query.TrimStart("?"c).Split("&"c)
-                           Assert.Equal(psBuyUrl, sUrl.GetLeftPart(UriPartial.Path))
-                           Assert.Equal("code=MultiApp.WeChat", "code=" & gen.DeDes(aQuery(0).Substring(5), sPwd))
-                           Assert.Equal("sn=" & CStr(Field(f, "psSN").GetValue(f)), "sn=" & gen.DeDes(aQuery(1).Substring(3), sPwd))
-                       End Using
-                       Folder("2", "file:///etc/passwd")
-                       Using f As MainForm = Open(u)
-                           Ui.Opened.Clear()
-                           Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
-                           Assert.Empty(Ui.Opened)
-                       End Using
-                   Finally
-                       Ui.LibraryRegistered = False
-                   End Try
+        Ui.RunRegistered(Sub(u)
+                   Folder("2")
+                   Using f As MainForm = Open(u)
+                       Ui.Opened.Clear()
+                       Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Dim gen As DalroVel.GF = CType(Field(f, "gen").GetValue(f), DalroVel.GF)
+                       Dim sPwd As String = CStr(Field(f, "psPwd").GetValue(f))
+                       Dim sUrl As New Uri(Ui.Opened.Single())
+                       Dim aQuery As String() = sUrl.Query.TrimStart("?"c).Split("&"c)
+                       Assert.Equal(psBuyUrl, sUrl.GetLeftPart(UriPartial.Path))
+                       Assert.Equal("code=MultiApp.WeChat", "code=" & gen.DeDes(aQuery(0).Substring(5), sPwd))
+                       Assert.Equal("sn=" & CStr(Field(f, "psSN").GetValue(f)), "sn=" & gen.DeDes(aQuery(1).Substring(3), sPwd))
+                   End Using
+                   Folder("2", "file:///etc/passwd")
+                   Using f As MainForm = Open(u)
+                       Ui.Opened.Clear()
+                       Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Assert.Empty(Ui.Opened)
+                   End Using
                End Sub)
     End Sub
 End Class
