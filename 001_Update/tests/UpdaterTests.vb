@@ -3,13 +3,11 @@ Imports UpdateForm = Update.Frm_Main
 
 ''' <summary>Update.exe's jobs through Frm_Main, against the update stand-in (stubs/StandIns) on port 8701.</summary>
 Public Class UpdaterTests
-    Private Shared ReadOnly psRepo As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", ".."))
     Private Shared ReadOnly psApp As String = Path.GetFullPath(AppContext.BaseDirectory)
 
     ''' <summary>A folder like the one Update.exe runs in, made current: Config.cfg, the old update config, main.cmd.</summary>
     Private Shared Function Folder(ByVal sVersion As String, Optional ByVal bConfig As Boolean = True, Optional ByVal bInstalled As Boolean = True) As String
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sDir)
+        Dim sDir As String = Ui.NewFolder()
         If bConfig Then
             File.WriteAllText(Path.Combine(sDir, "Config.cfg"), "<Config><Update><UIModel>Details</UIModel><OldUpdateConfigFile>Update.cfg</OldUpdateConfigFile>" &
                 "<NewUpdateConfigFile>http://127.0.0.1:8701/Update.xml</NewUpdateConfigFile>" &
@@ -19,7 +17,7 @@ Public Class UpdaterTests
             File.WriteAllText(Path.Combine(sDir, "Update.cfg"), "<Config><Update><Version>" & sVersion & "</Version><Files>" &
                 "<File Url=""Main.txt"" Ver=""" & sVersion & """ /><File Url=""Extra.txt"" Ver=""" & sVersion & """ /></Files></Update></Config>")
         End If
-        File.Copy(Path.Combine(psRepo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "main.cmd"))
+        File.Copy(Path.Combine(Ui.Repo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "main.cmd"))
         Environment.CurrentDirectory = sDir
         For Each s As String In {"Update", "Backup", "data"}
             If Directory.Exists(Path.Combine(psApp, s)) Then Directory.Delete(Path.Combine(psApp, s), True)
@@ -35,16 +33,12 @@ Public Class UpdaterTests
         Return f
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
-    End Function
-
     Private Shared Function Served(ByVal sName As String) As String
-        Return File.ReadAllText(Path.Combine(psRepo, "stubs", "update", "FILES", sName))
+        Return File.ReadAllText(Path.Combine(Ui.Repo, "stubs", "update", "FILES", sName))
     End Function
 
     Private Shared Function Rows(ByVal f As Form) As String()
-        Return Find(Of ListView)(f, "lvUpdateList").Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(2).Text).ToArray()
+        Return Ui.Find(Of ListView)(f, "lvUpdateList").Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(2).Text).ToArray()
     End Function
 
     <Fact>
@@ -53,18 +47,18 @@ Public Class UpdaterTests
                    Folder("1.0.0")
                    Using f As UpdateForm = Open()
                        Assert.Equal({"Main.txt|1.0.0|1.0.1", "Extra.txt|1.0.0|1.0.1"}, Rows(f))
-                       Assert.True(Find(Of Button)(f, "btnUpdate").Enabled)
+                       Assert.True(Ui.Find(Of Button)(f, "btnUpdate").Enabled)
                    End Using
                    Folder("1.0.1")
                    Using f As UpdateForm = Open()
-                       Assert.Equal("检测完毕，未发现新版，无需升级。", Find(Of Label)(f, "lblStatus").Text)
+                       Assert.Equal("检测完毕，未发现新版，无需升级。", Ui.Find(Of Label)(f, "lblStatus").Text)
                        Assert.Empty(Rows(f))
                    End Using
                    Folder("1.0.0", bConfig:=False)
                    Using f As UpdateForm = Open()
-                       Assert.Equal("无法找到软件配置文件[ Config.cfg ]，升级中断。", Find(Of Label)(f, "lblStatus").Text)
+                       Assert.Equal("无法找到软件配置文件[ Config.cfg ]，升级中断。", Ui.Find(Of Label)(f, "lblStatus").Text)
                        Assert.Empty(Rows(f))
-                       Assert.False(Find(Of Button)(f, "btnUpdate").Enabled)
+                       Assert.False(Ui.Find(Of Button)(f, "btnUpdate").Enabled)
                    End Using
                End Sub)
     End Sub
@@ -75,8 +69,8 @@ Public Class UpdaterTests
                    Dim sDir As String = Folder("1.0.0")
                    File.WriteAllText(Path.Combine(psApp, "Main.txt"), "old main")
                    Using f As UpdateForm = Open()
-                       Find(Of Button)(f, "btnUpdate").PerformClick()
-                       Assert.Equal("软件更新成功！", Find(Of Label)(f, "lblStatus").Text)
+                       Ui.Find(Of Button)(f, "btnUpdate").PerformClick()
+                       Assert.Equal("软件更新成功！", Ui.Find(Of Label)(f, "lblStatus").Text)
                    End Using
                    Assert.Equal(Served("Main.txt"), File.ReadAllText(Path.Combine(psApp, "Main.txt")))
                    Assert.Equal(Served("Extra.txt"), File.ReadAllText(Path.Combine(psApp, "data", "Extra.txt")))
@@ -90,13 +84,12 @@ Public Class UpdaterTests
     Public Sub U3_FirstInstall_GoesToTheChosenPath()
         Ui.Run(Sub(u)
                    Folder("", bInstalled:=False)
-                   u.FolderToChoose = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-                   Directory.CreateDirectory(u.FolderToChoose)
+                   u.FolderToChoose = Ui.NewFolder()
                    Using f As UpdateForm = Open()
-                       Assert.Equal("在线安装", Find(Of Button)(f, "btnUpdate").Text)
-                       Find(Of Button)(f, "btnInstallPath").PerformClick()
-                       Assert.Equal(u.FolderToChoose, Find(Of TextBox)(f, "txtInstallPath").Text)
-                       Find(Of Button)(f, "btnUpdate").PerformClick()
+                       Assert.Equal("在线安装", Ui.Find(Of Button)(f, "btnUpdate").Text)
+                       Ui.Find(Of Button)(f, "btnInstallPath").PerformClick()
+                       Assert.Equal(u.FolderToChoose, Ui.Find(Of TextBox)(f, "txtInstallPath").Text)
+                       Ui.Find(Of Button)(f, "btnUpdate").PerformClick()
                    End Using
                    Assert.Equal(Served("Main.txt"), File.ReadAllText(Path.Combine(u.FolderToChoose, "Main.txt")))
                    Assert.Equal(Served("Extra.txt"), File.ReadAllText(Path.Combine(u.FolderToChoose, "data", "Extra.txt")))
@@ -121,7 +114,7 @@ Public Class UpdaterTests
         Ui.Run(Sub(u)
                    Folder("1.0.1")
                    Using f As UpdateForm = Open()
-                       Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
                    End Using
                    Assert.Contains("mailto:support@mail.example", Ui.Opened)
                End Sub)

@@ -4,9 +4,7 @@ Imports DalroVel
 
 Public Class LibraryTests
     Private Shared Function TempFile(ByVal sName As String) As String
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sDir)
-        Return Path.Combine(sDir, sName)
+        Return Path.Combine(Ui.NewFolder(), sName)
     End Function
 
     <Fact>

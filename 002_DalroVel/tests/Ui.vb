@@ -82,6 +82,21 @@ Public Class Ui
         Next
     End Sub
 
+    ''' <summary>The repository's root, five folders above a test project's bin/Debug/net48.</summary>
+    Public Shared ReadOnly Repo As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", ".."))
+
+    ''' <summary>A new empty folder in the temporary folder.</summary>
+    Public Shared Function NewFolder() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Return sDir
+    End Function
+
+    ''' <summary>A control of the form, by name.</summary>
+    Public Shared Function Find(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
+        Return CType(f.Controls.Find(sName, True)(0), T)
+    End Function
+
     ''' <summary>Processes window messages until the condition holds or the wait runs out.</summary>
     Public Shared Function WaitFor(ByVal fnDone As Func(Of Boolean), Optional ByVal iSeconds As Integer = 30) As Boolean
         Dim dtEnd As DateTime = Now.AddSeconds(iSeconds)

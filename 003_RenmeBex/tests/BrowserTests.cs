@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using DalroVel.Tests;
 using OpenQA.Selenium;
 using Xunit;
+using static DalroVel.Tests.Ui;
 using static RenmeBex.Tests.StartUpTests;
 
 namespace RenmeBex.Tests

@@ -6,6 +6,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using DalroVel.Tests;
 using Xunit;
+using static DalroVel.Tests.Ui;
 
 namespace RenmeBex.Tests
 {
@@ -15,7 +16,6 @@ namespace RenmeBex.Tests
     /// </summary>
     public class StartUpTests
     {
-        static readonly string psRepo = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", ".."));
         static readonly string psAppConfigFile = AppContext.BaseDirectory + "DouDian.config";
         static readonly string psIniFile = AppContext.BaseDirectory + "config.ini";
         const string psBuyUrl = "http://127.0.0.1:8702/pay/order.aspx";
@@ -23,8 +23,7 @@ namespace RenmeBex.Tests
         /// <summary>A folder like the one RenmeBex.exe runs in, made current, and its config beside the exe.</summary>
         internal static string Folder(bool bConfig = true)
         {
-            string sDir = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(sDir);
+            string sDir = NewFolder();
             Environment.CurrentDirectory = sDir;
             File.Delete(psIniFile);
             File.Delete(psAppConfigFile);
@@ -45,7 +44,6 @@ namespace RenmeBex.Tests
         }
 
         internal static ToolStripItem Item(Form f, string sName) => ((StatusStrip)f.Controls.Find("statusStrip1", true)[0]).Items[sName];
-        internal static T Find<T>(Form f, string sName) where T : Control => (T)f.Controls.Find(sName, true)[0];
         internal static FieldInfo Field(string sName) => typeof(FormMain).GetField(sName, BindingFlags.NonPublic | BindingFlags.Instance);
         internal static object Get(FormMain f, string sName) => Field(sName).GetValue(f);
         internal static void Set(FormMain f, string sName, object oValue) => Field(sName).SetValue(f, oValue);
@@ -59,7 +57,7 @@ namespace RenmeBex.Tests
             {
                 string sDir = Folder();
                 File.WriteAllText(Path.Combine(sDir, "Config.cfg"), "<Config><Update><Version>1.0.0</Version><NewUpdateConfigFile>http://127.0.0.1:8701/Update.xml</NewUpdateConfigFile></Update></Config>");
-                File.Copy(Path.Combine(psRepo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "Update.exe"));
+                File.Copy(Path.Combine(Repo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "Update.exe"));
                 using (var f = Open()) Assert.True(Ui.WaitFor(() => f.IsDisposed || !f.Visible));
                 Assert.True(Ui.WaitFor(() => File.Exists(Path.Combine(sDir, "MultiApp.log"))));
 

@@ -4,14 +4,12 @@ Imports MainForm = MultiWeChat.Frm_Main
 
 ''' <summary>MultiWeChat.exe's jobs through Frm_Main, against the licence and update stand-ins (stubs/StandIns).</summary>
 Public Class MultiWeChatTests
-    Private Shared ReadOnly psRepo As String = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", ".."))
     Private Const psBuyUrl As String = "http://127.0.0.1:8702/pay/order.aspx"
 
     ''' <summary>A folder like the one MultiWeChat.exe runs in, made current, with MultiApp.cmd and, if given, the config.</summary>
     Private Shared Function Folder(Optional ByVal sOpenNum As String = Nothing, Optional ByVal sBuyUrl As String = psBuyUrl) As String
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(sDir)
-        File.Copy(Path.Combine(psRepo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "MultiApp.cmd"))
+        Dim sDir As String = Ui.NewFolder()
+        File.Copy(Path.Combine(Ui.Repo, "stubs", "MultiApp", "MultiApp.cmd"), Path.Combine(sDir, "MultiApp.cmd"))
         If sOpenNum IsNot Nothing Then
             File.WriteAllText(Path.Combine(sDir, "MultiWeChat.config"), "<QualanixMultiApp><OpenNum>" & sOpenNum & "</OpenNum><BuyUrl>" & sBuyUrl & "</BuyUrl>" &
                 "<SlsUrl>http://127.0.0.1:8702/sls/key.aspx</SlsUrl><Tips>只开两个</Tips></QualanixMultiApp>")
@@ -21,15 +19,11 @@ Public Class MultiWeChatTests
     End Function
 
     ''' <summary>Starts Frm_Main as the program does; the library's registration form is closed by the user.</summary>
-    Private Shared Function Open(ByVal u As Ui) As MainForm
+    Private Shared Function Open() As MainForm
         Dim f As New MainForm()
         f.Show()
-        Assert.True(Ui.WaitFor(Function() Not f.Visible OrElse Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslVersion").Text.StartsWith("版本: ") AndAlso Not f.IsDisposed))
+        Assert.True(Ui.WaitFor(Function() Not f.Visible OrElse Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslVersion").Text.StartsWith("版本: ") AndAlso Not f.IsDisposed))
         Return f
-    End Function
-
-    Private Shared Function Find(Of T As Control)(ByVal f As Form, ByVal sName As String) As T
-        Return CType(f.Controls.Find(sName, True)(0), T)
     End Function
 
     Private Shared Function Field(ByVal f As MainForm, ByVal sName As String) As FieldInfo
@@ -45,14 +39,14 @@ Public Class MultiWeChatTests
     Public Sub M1_StartUp_CreatesOrReadsTheConfig_UpdatesWhenTheServedVersionDiffers()
         Ui.RunRegistered(Sub(u)
                    Dim sDir As String = Folder()
-                   Using f As MainForm = Open(u)
+                   Using f As MainForm = Open()
                        Assert.Equal("3", XDocument.Load(Path.Combine(sDir, "MultiWeChat.config")).Root.Element("OpenNum").Value)
-                       Assert.Equal(3D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
+                       Assert.Equal(3D, Ui.Find(Of NumericUpDown)(f, "txtAppAmount").Value)
                    End Using
                    Folder("2")
-                   Using f As MainForm = Open(u)
-                       Assert.Equal(2D, Find(Of NumericUpDown)(f, "txtAppAmount").Value)
-                       Assert.Equal("只开两个", Find(Of Label)(f, "lblTips").Text)
+                   Using f As MainForm = Open()
+                       Assert.Equal(2D, Ui.Find(Of NumericUpDown)(f, "txtAppAmount").Value)
+                       Assert.Equal("只开两个", Ui.Find(Of Label)(f, "lblTips").Text)
                        Assert.Equal(psBuyUrl, Field(f, "psBuyUrl").GetValue(f))
                        Assert.Equal("http://127.0.0.1:8702/sls/key.aspx", Field(f, "psSlsUrl").GetValue(f))
                        Assert.False(CBool(Field(f, "pbRegister").GetValue(f)))
@@ -61,7 +55,7 @@ Public Class MultiWeChatTests
                    File.WriteAllText(Path.Combine(sDir, "Config.cfg"), "<Config><Update><Version>1.0.0</Version>" &
                        "<NewUpdateConfigFile>http://127.0.0.1:8701/Update.xml</NewUpdateConfigFile></Update></Config>")
                    File.Copy(Path.Combine(sDir, "MultiApp.cmd"), Path.Combine(sDir, "Update.exe"))
-                   Using f As MainForm = Open(u)
+                   Using f As MainForm = Open()
                        Assert.True(Ui.WaitFor(Function() f.IsDisposed OrElse Not f.Visible))
                    End Using
                    Assert.True(Ui.WaitFor(Function() Starts(sDir).Length = 1))
@@ -74,9 +68,9 @@ Public Class MultiWeChatTests
                    Dim sKey As String = "HKEY_CURRENT_USER\Software\Tencent\WeChat"
                    Try
                        Dim sDir As String = Folder("2")
-                       Using f As MainForm = Open(u)
+                       Using f As MainForm = Open()
                            Ui.Opened.Clear()
-                           Find(Of Button)(f, "btnOpenApp").PerformClick()
+                           Ui.Find(Of Button)(f, "btnOpenApp").PerformClick()
                            Assert.Equal("您还没有购买授权，购买授权后将自动开通多开功能", u.Dialogs.Last())
                            Assert.StartsWith(psBuyUrl & "?code=", Ui.Opened.Single())
                            Assert.True(f.IsDisposed OrElse Not f.Visible)
@@ -84,12 +78,12 @@ Public Class MultiWeChatTests
                        End Using
 
                        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\Tencent\WeChat", False)
-                       Using f As MainForm = Open(u)
+                       Using f As MainForm = Open()
                            Field(f, "pbRegister").SetValue(f, True)
                            Field(f, "psExpireDate").SetValue(f, Today.AddDays(30).ToString("yyyy-MM-dd"))
-                           Find(Of Button)(f, "btnOpenApp").PerformClick()
+                           Ui.Find(Of Button)(f, "btnOpenApp").PerformClick()
                            Microsoft.Win32.Registry.SetValue(sKey, "InstallPath", "/opt/wechat")
-                           Find(Of Button)(f, "btnOpenApp").PerformClick()
+                           Ui.Find(Of Button)(f, "btnOpenApp").PerformClick()
                        End Using
                        Dim sArgs As String = "WeChat.exe Mutant _WeChat_App_Instance_Identity_Mutex_Name {0}\WeChat.exe Qualanix.MultiApp 2"
                        Assert.Equal({String.Format(sArgs, "C:\Program Files (x86)\Tencent\WeChat"), String.Format(sArgs, "C:\Program Files (x86)\Tencent\WeChat"),
@@ -104,11 +98,11 @@ Public Class MultiWeChatTests
     Public Sub M3_TheCountIsSavedWhenTheFieldLosesFocus()
         Ui.Run(Sub(u)
                    Dim sDir As String = Folder("2")
-                   Using f As MainForm = Open(u)
-                       Dim n As NumericUpDown = Find(Of NumericUpDown)(f, "txtAppAmount")
+                   Using f As MainForm = Open()
+                       Dim n As NumericUpDown = Ui.Find(Of NumericUpDown)(f, "txtAppAmount")
                        n.Focus()
                        n.Value = 5
-                       Find(Of Button)(f, "btnOpenApp").Focus()
+                       Ui.Find(Of Button)(f, "btnOpenApp").Focus()
                        Application.DoEvents()
                    End Using
                    Assert.Equal("5", XDocument.Load(Path.Combine(sDir, "MultiWeChat.config")).Root.Element("OpenNum").Value)
@@ -119,9 +113,9 @@ Public Class MultiWeChatTests
     Public Sub M4_BuyLinkOpensBuyUrlWithTheEncryptedCodeAndSerial_NotANonWebUrl()
         Ui.RunRegistered(Sub(u)
                    Folder("2")
-                   Using f As MainForm = Open(u)
+                   Using f As MainForm = Open()
                        Ui.Opened.Clear()
-                       Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
                        Dim gen As DalroVel.GF = CType(Field(f, "gen").GetValue(f), DalroVel.GF)
                        Dim sPwd As String = CStr(Field(f, "psPwd").GetValue(f))
                        Dim sUrl As New Uri(Ui.Opened.Single())
@@ -131,9 +125,9 @@ Public Class MultiWeChatTests
                        Assert.Equal("sn=" & CStr(Field(f, "psSN").GetValue(f)), "sn=" & gen.DeDes(aQuery(1).Substring(3), sPwd))
                    End Using
                    Folder("2", "file:///etc/passwd")
-                   Using f As MainForm = Open(u)
+                   Using f As MainForm = Open()
                        Ui.Opened.Clear()
-                       Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
                        Assert.Empty(Ui.Opened)
                    End Using
                End Sub)
