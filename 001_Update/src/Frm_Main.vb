@@ -645,7 +645,8 @@ Public Class Frm_Main
                 End If
             End If
             If bClose Or psAutoUpdate = "YES" Or psConfirmAfterUpdate = "NO" Then
-                Me.Close()
+                'Mono 在 Load 中关闭窗体后仍会显示这个已释放的主窗体（ObjectDisposedException），故等窗体显示后再关闭
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             End If
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "升级完成后执行指令时出错", "", False, True)

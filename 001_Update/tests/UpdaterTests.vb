@@ -81,6 +81,20 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
+    Public Sub U2_HiddenAutomaticUpdate_InstallsAndEndsCleanlyFromTheProgramsStart()
+        Dim sDir As String = Folder("1.0.0")
+        File.WriteAllText(Path.Combine(sDir, "New.xml"), File.ReadAllText(Path.Combine(Ui.Repo, "stubs", "update", "Update.xml")).Replace("<AutoUpdate>NO", "<AutoUpdate>YES").Replace("<HideForm>NO", "<HideForm>YES"))
+        File.WriteAllText(Path.Combine(sDir, "Config.cfg"), File.ReadAllText(Path.Combine(sDir, "Config.cfg")).Replace("http://127.0.0.1:8701/Update.xml", "New.xml"))
+        Using p As Process = Process.Start(New ProcessStartInfo("mono", Path.Combine(psApp, "Update.exe")) With {.UseShellExecute = False})
+            Assert.True(p.WaitForExit(300000))
+            Assert.Equal(0, p.ExitCode)
+        End Using
+        Assert.Equal(Served("Main.txt"), File.ReadAllText(Path.Combine(psApp, "Main.txt")))
+        Assert.True(Ui.WaitFor(Function() File.Exists(Path.Combine(sDir, "MultiApp.log"))))
+        Assert.Equal("--from-update 1", File.ReadAllText(Path.Combine(sDir, "MultiApp.log")).Trim())
+    End Sub
+
+    <Fact>
     Public Sub U3_FirstInstall_GoesToTheChosenPath()
         Ui.Run(Sub(u)
                    Folder("", bInstalled:=False)
