@@ -6,11 +6,11 @@ cd "$(dirname "$0")"
 dotnet build Backend.slnx -nologo -v q || exit 1
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 export MONO_IOMAP=all
-# RenmeBex's browser: Selenium Manager of this machine's architecture finds chromedriver and is
-# given Debian's chromium launcher, which adds the flags of /etc/chromium.d (see stubs/start.sh).
+# RenmeBex's browser: Selenium Manager of this machine's architecture finds chromedriver and, for
+# Chrome, Debian's chromium launcher, which adds the flags of /etc/chromium.d (see stubs/start.sh).
 rid=linux-x64; [ "$(uname -m)" = aarch64 ] && rid=linux-arm64
 export SE_MANAGER_PATH="$PWD/003_RenmeBex/src/bin/Debug/net48/runtimes/$rid/native/selenium-manager"
-export SE_BROWSER_PATH=/usr/bin/chromium SE_OFFLINE=true
+export SE_OFFLINE=true
 tests=$(for p in */tests/*.Tests.??proj; do n=$(basename "${p%.*}"); echo "$(dirname "$p")/bin/Debug/net48/$n.dll"; done)
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" $tests -noshadow -parallel none 2>&1 | tee /tmp/backend-tests.log
 rc=$?

@@ -55,6 +55,9 @@ namespace RenmeBex.Tests
                 {
                     Find<Button>(f, "btnOpenBrowser").PerformClick();
                     Assert.Equal("请先选择浏览器", u.Dialogs.Last());
+                    Find<ComboBox>(f, "cbbBrowser").SelectedItem = "Firefox";
+                    Find<Button>(f, "btnOpenBrowser").PerformClick();
+                    Assert.Contains("错误提示: 加载浏览器驱动时出错", u.Dialogs.Last());
                     Assert.Null(Get(f, "oDriver"));
                     f.Close();
                 }
