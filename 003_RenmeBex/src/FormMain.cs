@@ -231,6 +231,11 @@ namespace RenmeBex
                 }
                 return oElement;
             }
+            catch (NoSuchElementException)//元素不存在时只记录，不弹窗
+            {
+                poEx.SaveEvent("GetElement", "识别元素时出错：" + sValue);
+                return null;
+            }
             catch (Exception ex)
             {
                 poEx.Show(ex, "GetElement", "识别元素时出错：" + sValue);
@@ -982,7 +987,7 @@ namespace RenmeBex
                     }
 
                     IReadOnlyList<IWebElement> oButtons = GetElements(SelectorType.XPath, "//*[@id=\"card_list_scroll_container\"]//button/span[text()=\"去铺货\"]");
-                    foreach (IWebElement oButton in oButtons)
+                    foreach (IWebElement oButton in oButtons.Skip(iPage == piBeginPage ? piBeginNumber - 1 : 0))//开始页跳过开始编号之前的产品
                     {
                         try
                         {
@@ -1243,6 +1248,7 @@ namespace RenmeBex
                         oDriver.Close();
                     }
                     oDriver.SwitchTo().Window(oWindowHandles[0]);
+                    piWindowHandles = 0;//只剩第一个窗口
                 }
                 catch (Exception)
                 {

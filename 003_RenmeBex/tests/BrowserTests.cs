@@ -98,9 +98,11 @@ namespace RenmeBex.Tests
                 using (var f = OpenBrowser("2001", "3"))
                 {
                     Set(f, "pbRegister", true);
+                    int iDialogs = u.Dialogs.Count;
                     Find<Button>(f, "btnAutoDistribution").PerformClick();
                     Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
                     Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+                    Assert.Equal(iDialogs, u.Dialogs.Count);
                     Assert.Equal("[{\"id\": 1, \"title\": \"批量价商品\", \"prices\": [\"11.5\", \"14.26\"]}, " +
                                  "{\"id\": 3, \"title\": \"逐行价商品\", \"prices\": [\"23\", \"10.12\"]}]", Shop("/api/published"));
                     Ui.WaitFor(() => Log(f).Contains("第 3/3 个产品铺货完成。"), 5);
@@ -113,14 +115,14 @@ namespace RenmeBex.Tests
         }
 
         [Fact]
-        public void R4_Stop_EndsTheRunAfterTheCurrentProduct_OrSaysNothingRuns()
+        public void R4_Stop_EndsARunBySupplierNameAfterTheCurrentProduct_ARunByIdFollowsFromTheBeginNumber()
         {
             Ui.RunRegistered(u =>
             {
                 Folder();
                 Shop("/api/products", "[" + Product(1, "商品一", false, true, "[[10.0,19.9]]") + "," + Product(2, "商品二", false, true, "[[20.0,30.0]]") + "," +
                                             Product(3, "商品三", false, true, "[[30.0,40.0]]") + "]");
-                using (var f = OpenBrowser("2001", "0"))
+                using (var f = OpenBrowser("测试供应商", "0"))
                 {
                     Find<Button>(f, "btnStopDistribution").PerformClick();
                     Assert.Equal("还未开始铺货或铺货已结束，无需停止铺货。", u.Dialogs.Last());
@@ -131,6 +133,12 @@ namespace RenmeBex.Tests
                     Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 300));
                     Assert.True(Ui.WaitFor(() => Log(f).Contains("收到停止铺货指令，铺货中止。"), 5));
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}]", Shop("/api/published"));
+                    Find<TextBox>(f, "txtSuplier").Text = "2001";
+                    Find<TextBox>(f, "txtBeginNumber").Text = "2";
+                    Find<Button>(f, "btnAutoDistribution").PerformClick();
+                    Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
+                    Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+                    Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}, {\"id\": 2, \"title\": \"商品二\", \"prices\": [\"23\"]}, {\"id\": 3, \"title\": \"商品三\", \"prices\": [\"34.5\"]}]", Shop("/api/published"));
                     f.Close();
                 }
             });

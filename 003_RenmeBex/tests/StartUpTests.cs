@@ -20,12 +20,12 @@ namespace RenmeBex.Tests
         static readonly string psIniFile = AppContext.BaseDirectory + "config.ini";
         const string psBuyUrl = "http://127.0.0.1:8702/pay/order.aspx";
 
-        /// <summary>A folder like the one RenmeBex.exe runs in, made current, and its config beside the exe.</summary>
+        /// <summary>A folder like the one RenmeBex.exe runs in, made current, its config and the config.ini the build ships beside the exe.</summary>
         internal static string Folder(bool bConfig = true)
         {
             string sDir = NewFolder();
             Environment.CurrentDirectory = sDir;
-            File.Delete(psIniFile);
+            File.Copy(Path.Combine(Repo, "003_RenmeBex", "src", "bin", "Debug", "net48", "config.ini"), psIniFile, true);
             File.Delete(psAppConfigFile);
             if (bConfig)
             {
@@ -62,7 +62,12 @@ namespace RenmeBex.Tests
                 Assert.True(Ui.WaitFor(() => File.Exists(Path.Combine(sDir, "MultiApp.log"))));
 
                 Folder(false);
-                using (var f = Open()) Assert.Contains("<SlsUrl></SlsUrl>", File.ReadAllText(psAppConfigFile));
+                using (var f = Open())
+                {
+                    Assert.Contains("<SlsUrl></SlsUrl>", File.ReadAllText(psAppConfigFile));
+                    Assert.Equal(new[] { "排序字段", "销量", "价格", "上架时间", "排序方式", "升序", "降序" },
+                        Find<ComboBox>(f, "cbbSortField").Items.Cast<string>().Concat(Find<ComboBox>(f, "cbbSortBy").Items.Cast<string>()).ToArray());
+                }
 
                 Folder();
                 File.WriteAllText(psIniFile, "[qualanix]\nsuplier=12345\nbrowser=Chrome\nkeywords=茶杯\npausetime=99\nsortfield=价格\nsortby=\n" +
