@@ -45,6 +45,14 @@ namespace RenmeBex.Tests
 
         static string Log(Form f) => Find<RichTextBox>(f, "rtxtLog").Text;
 
+        /// <summary>Clicks 自动铺货 and waits until the run has started and ended.</summary>
+        static void Distribute(FormMain f)
+        {
+            Find<Button>(f, "btnAutoDistribution").PerformClick();
+            Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
+            Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+        }
+
         [Fact]
         public void R2_OpenBrowser_OpensTheShopLoginPageAndWritesTheIni_OrAsksForABrowser()
         {
@@ -99,9 +107,7 @@ namespace RenmeBex.Tests
                 {
                     Set(f, "pbRegister", true);
                     int iDialogs = u.Dialogs.Count;
-                    Find<Button>(f, "btnAutoDistribution").PerformClick();
-                    Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
-                    Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+                    Distribute(f);
                     Assert.Equal(iDialogs, u.Dialogs.Count);
                     Assert.Equal("[{\"id\": 1, \"title\": \"批量价商品\", \"prices\": [\"11.5\", \"14.26\"]}, " +
                                  "{\"id\": 3, \"title\": \"逐行价商品\", \"prices\": [\"23\", \"10.12\"]}]", Shop("/api/published"));
@@ -135,9 +141,7 @@ namespace RenmeBex.Tests
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}]", Shop("/api/published"));
                     Find<TextBox>(f, "txtSuplier").Text = "2001";
                     Find<TextBox>(f, "txtBeginNumber").Text = "2";
-                    Find<Button>(f, "btnAutoDistribution").PerformClick();
-                    Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
-                    Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+                    Distribute(f);
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}, {\"id\": 2, \"title\": \"商品二\", \"prices\": [\"23\"]}, {\"id\": 3, \"title\": \"商品三\", \"prices\": [\"34.5\"]}]", Shop("/api/published"));
                     f.Close();
                 }
