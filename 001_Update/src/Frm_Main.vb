@@ -271,7 +271,7 @@ Public Class Frm_Main
             '下载站点目录
             sValue = GetXmlElement(psNewUpdateConfigFile, "/Config/Update/DownLoadUrl", "", False)
             If sValue <> "" Then
-                psDownLoadUrl = sValue.ToUpper
+                psDownLoadUrl = sValue
             End If
             '首次安装
             If File.Exists(psOldUpdateConfigFile) = False Then
@@ -415,11 +415,11 @@ Public Class Frm_Main
                     Select Case obXmlReader.NodeType
                         Case XmlNodeType.Element
                             If obXmlReader.Name = "File" Then
-                                sFileUrl = obXmlReader.GetAttribute("Url").ToString
-                                sNewFileVer = obXmlReader.GetAttribute("Ver").ToString
-                                sUpdateDate = obXmlReader.GetAttribute("Date").ToString
-                                sFileDownLoadSavePath = obXmlReader.GetAttribute("SavePath").ToString
-                                sFileDownLoadSaveName = obXmlReader.GetAttribute("SaveName").ToString
+                                sFileUrl = obXmlReader.GetAttribute("Url") & ""
+                                sNewFileVer = obXmlReader.GetAttribute("Ver") & ""
+                                sUpdateDate = obXmlReader.GetAttribute("Date") & ""
+                                sFileDownLoadSavePath = obXmlReader.GetAttribute("SavePath") & ""
+                                sFileDownLoadSaveName = obXmlReader.GetAttribute("SaveName") & ""
                                 '获取旧版的文件版本号
                                 If pbFirstInstall Then
                                     sOldFileVer = ""
@@ -577,12 +577,14 @@ Public Class Frm_Main
     '下载文件，URL为文件下载路径，sFilename 保存到本地的路径
     Private Function DownLoadFile(ByVal sURL As String, ByVal sFileName As String, Optional ByVal iRow As Integer = 0, Optional ByVal iCol As Integer = 0) As Boolean
         Dim bReturn As Boolean = False
+        Dim objHttpWebResponse As HttpWebResponse = Nothing
+        Dim objMyFile As Stream = Nothing
         Try
             '获取文件下载的URL， 新建文件，文件流
-            Dim objHttpWebResponse As HttpWebResponse = DirectCast(DirectCast(WebRequest.Create(sURL), HttpWebRequest).GetResponse, HttpWebResponse)
+            objHttpWebResponse = DirectCast(DirectCast(WebRequest.Create(sURL), HttpWebRequest).GetResponse, HttpWebResponse)
             Dim lFileTotalLength As Long = objHttpWebResponse.ContentLength
             Dim objFileStream As Stream = objHttpWebResponse.GetResponseStream                  '读取URL
-            Dim objMyFile As Stream = New FileStream(sFileName, FileMode.Create)            '创建文件
+            objMyFile = New FileStream(sFileName, FileMode.Create)            '创建文件
             Dim lFileCurrentLength As Long = 0
             Dim bData() As Byte = New Byte(81920) {}
             '初始化进度条
@@ -611,6 +613,9 @@ Public Class Frm_Main
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "下载文件[" & sURL & "]时出错", "", False, True)
             bReturn = False
+        Finally
+            If objMyFile IsNot Nothing Then objMyFile.Close()
+            If objHttpWebResponse IsNot Nothing Then objHttpWebResponse.Close()
         End Try
         Return bReturn
     End Function

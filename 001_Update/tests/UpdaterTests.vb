@@ -34,7 +34,7 @@ Public Class UpdaterTests
     End Function
 
     Private Shared Function Served(ByVal sName As String) As String
-        Return File.ReadAllText(Path.Combine(Ui.Repo, "stubs", "update", "FILES", sName))
+        Return File.ReadAllText(Path.Combine(Ui.Repo, "stubs", "update", "files", sName))
     End Function
 
     Private Shared Function Rows(ByVal f As Form) As String()
