@@ -87,7 +87,7 @@ Module Mod_Gen
 
     '功能：判断邮件地址
     Private Function IsMailAddress(ByVal sEmail As String, Optional ByVal bShowException As Boolean = False) As Boolean
-        Dim sFromat As String = "([\.a-zA-Z0-9_-]){2,10}@([a-zA-Z0-9_-]){2,10}(\.([a-zA-Z0-9]){2,}){1,4}$"
+        Dim sFromat As String = "([\.a-zA-Z0-9_-]){2,10}@([a-zA-Z0-9_-])+(\.([a-zA-Z0-9-])+){1,4}$"
         Try
             Return System.Text.RegularExpressions.Regex.IsMatch(sEmail, sFromat)
         Catch ex As Exception
@@ -245,6 +245,11 @@ Module Mod_Gen
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "发送邮件时出错", "", bShowException, bSaveException)
             SendMailA = "$False$"
+        Finally
+            '释放附件文件及连接；Mono 的 MailMessage.Dispose 不释放附件，所以先释放附件
+            mMail.Attachments.Dispose()
+            mMail.Dispose()
+            mSmtp.Dispose()
         End Try
     End Function
 

@@ -573,26 +573,26 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim oCmd As New SqlCommand(sSQL, oConn)
-            Dim oDR As SqlDataReader = oCmd.ExecuteReader
-            oDR.Read()
-            If oDR.HasRows Then
-                If dicParams Is Nothing Then
-                    dicParams = New Dictionary(Of String, String)
+            Using oDR As SqlDataReader = oCmd.ExecuteReader
+                oDR.Read()
+                If oDR.HasRows Then
+                    If dicParams Is Nothing Then
+                        dicParams = New Dictionary(Of String, String)
+                    End If
+                    If dicParams.Count <= 0 Then
+                        For iIdx = 0 To oDR.FieldCount - 1
+                            dicParams.Add(oDR.GetName(iIdx), FmtFV(oDR(iIdx), ""))
+                        Next
+                    Else
+                        sFieldNames = dicParams.Keys.ToArray
+                        For iIdx = 0 To sFieldNames.Count - 1
+                            sFieldName = sFieldNames(iIdx)
+                            oValue = oDR.Item(sFieldNames(iIdx))
+                            dicParams.Item(sFieldNames(iIdx)) = FmtFV(oValue, dicParams.Item(sFieldNames(iIdx)))
+                        Next
+                    End If
                 End If
-                If dicParams.Count <= 0 Then
-                    For iIdx = 0 To oDR.FieldCount - 1
-                        dicParams.Add(oDR.GetName(iIdx), FmtFV(oDR(iIdx), ""))
-                    Next
-                Else
-                    sFieldNames = dicParams.Keys.ToArray
-                    For iIdx = 0 To sFieldNames.Count - 1
-                        sFieldName = sFieldNames(iIdx)
-                        oValue = oDR.Item(sFieldNames(iIdx))
-                        dicParams.Item(sFieldNames(iIdx)) = FmtFV(oValue, dicParams.Item(sFieldNames(iIdx)))
-                    Next
-                End If
-            End If
-            oDR.Close()
+            End Using
             oCmd.Dispose()
             Return True
         Catch ex As Exception
@@ -750,6 +750,7 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sFNames As String = "", sFValues As String = ""
+            Dim oCmd As New SqlCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sFNames.Length > 0 Then
@@ -757,14 +758,16 @@ Public Class MsSQL
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= ",''"
                         Else
-                            sFValues &= ",'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= ",@p" & oCmd.Parameters.Count
+                            oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value.ToString)
                         End If
                     Else
                         sFNames &= oFieldValue.Key
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= "''"
                         Else
-                            sFValues &= "'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= "@p" & oCmd.Parameters.Count
+                            oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value.ToString)
                         End If
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
@@ -807,10 +810,12 @@ Public Class MsSQL
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sFNames.Length > 0 Then
                         sFNames &= "," & oFieldValue.Key
-                        sFValues &= "," & oFieldValue.Value
+                        sFValues &= ",@p" & oCmd.Parameters.Count
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value)
                     Else
                         sFNames &= oFieldValue.Key
-                        sFValues &= oFieldValue.Value
+                        sFValues &= "@p" & oCmd.Parameters.Count
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value)
                     End If
                 Else
                     If sFNames.Length > 0 Then
@@ -827,7 +832,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -851,12 +859,15 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sData As String = ""
+            Dim oCmd As New SqlCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format(",{0}=@p{1}", oFieldValue.Key, oCmd.Parameters.Count)
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value.ToString)
                     Else
-                        sData &= String.Format("{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format("{0}=@p{1}", oFieldValue.Key, oCmd.Parameters.Count)
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value.ToString)
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
                     If oFieldValue.Value = DateTime.MinValue Or oFieldValue.Value = DateTime.MaxValue Then
@@ -891,9 +902,11 @@ Public Class MsSQL
                     End If
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format(",{0}=@p{1}", oFieldValue.Key, oCmd.Parameters.Count)
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value)
                     Else
-                        sData &= String.Format("{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format("{0}=@p{1}", oFieldValue.Key, oCmd.Parameters.Count)
+                        oCmd.Parameters.AddWithValue("@p" & oCmd.Parameters.Count, oFieldValue.Value)
                     End If
                 Else
                     If sData.Length > 0 Then
@@ -908,7 +921,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -969,11 +985,11 @@ Public Class MsSQL
                                     Optional ByVal bOverWrite As Boolean = True, _
                                     Optional ByVal bShowException As Boolean = False) As Boolean
         DataBaseBackup = False
+        Dim oCmd As New SqlCommand
+        Dim sState As String = "1", sState2 As String = "1"
         Try
             Dim sBackupFile As String, sTmpFile As String = ""
-            Dim oCmd As New SqlCommand
             Dim sOption As String = ""
-            Dim sState As String, sState2 As String
             sMappedDrive = sMappedDrive.Trim
             If oConn.State <> ConnectionState.Open Then
                 If bShowException Then
@@ -1089,10 +1105,19 @@ Public Class MsSQL
             Return True
         Catch ex As Exception
             poEx.Show(ex, "DataBaseBackup:SqlClient", "备份数据库时出错.", "", bShowException, True)
+            '出错时也还原服务器的配置
+            If sState2 <> "1" Then
+                Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
+            End If
+            If sState <> "1" Then
+                Me.SP_Configure(oCmd, "show advanced options") = sState
+            End If
         End Try
     End Function
     Public Function DataBaseBackup(ByRef oConn As OleDbConnection, ByVal sDBName As String, ByVal sDBBackupPath As String, Optional ByVal sDBBackupName As String = "", Optional ByVal sMappedDrive As String = "", Optional ByVal sMappedPath As String = "", Optional ByVal sShareUserID As String = "", Optional ByVal sShareUserPwd As String = "", Optional ByVal bCheckSum As Boolean = True, Optional ByVal bDifferential As Boolean = False, Optional ByVal bCompression As Boolean = False, Optional ByVal bOverWrite As Boolean = True, Optional ByVal bShowException As Boolean = False) As Boolean
         DataBaseBackup = False
+        Dim oCmd As New OleDbCommand
+        Dim sState As String = "1", sState2 As String = "1"
         Try
             If psDB_Driver.ToUpper = "ACCESS" Then
                 If bShowException Then
@@ -1101,9 +1126,7 @@ Public Class MsSQL
                 Return False
             End If
             Dim sBackupFile As String, sTmpFile As String = ""
-            Dim oCmd As New OleDbCommand
             Dim sOption As String = ""
-            Dim sState As String, sState2 As String
             sMappedDrive = sMappedDrive.Trim
             If oConn.State <> ConnectionState.Open Then
                 If bShowException Then
@@ -1214,10 +1237,19 @@ Public Class MsSQL
             Return True
         Catch ex As Exception
             poEx.Show(ex, "DataBaseBackup:OleDb", "备份数据库时出错.", "", bShowException, True)
+            '出错时也还原服务器的配置
+            If sState2 <> "1" Then
+                Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
+            End If
+            If sState <> "1" Then
+                Me.SP_Configure(oCmd, "show advanced options") = sState
+            End If
         End Try
     End Function
     Public Function DataBaseBackup(ByRef oConn As OdbcConnection, ByVal sDBName As String, ByVal sDBBackupPath As String, Optional ByVal sDBBackupName As String = "", Optional ByVal sMappedDrive As String = "", Optional ByVal sMappedPath As String = "", Optional ByVal sShareUserID As String = "", Optional ByVal sShareUserPwd As String = "", Optional ByVal bCheckSum As Boolean = True, Optional ByVal bDifferential As Boolean = False, Optional ByVal bCompression As Boolean = False, Optional ByVal bOverWrite As Boolean = True, Optional ByVal bShowException As Boolean = False) As Boolean
         DataBaseBackup = False
+        Dim oCmd As New OdbcCommand
+        Dim sState As String = "1", sState2 As String = "1"
         Try
             If psDB_Driver.ToUpper = "ACCESS" Then
                 If bShowException Then
@@ -1226,9 +1258,7 @@ Public Class MsSQL
                 Return False
             End If
             Dim sBackupFile As String, sTmpFile As String = ""
-            Dim oCmd As New OdbcCommand
             Dim sOption As String = ""
-            Dim sState As String, sState2 As String
             sMappedDrive = sMappedDrive.Trim
             If oConn.State <> ConnectionState.Open Then
                 If bShowException Then
@@ -1339,6 +1369,13 @@ Public Class MsSQL
             Return True
         Catch ex As Exception
             poEx.Show(ex, "DataBaseBackup:ODBC", "备份数据库时出错.", "", bShowException, True)
+            '出错时也还原服务器的配置
+            If sState2 <> "1" Then
+                Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
+            End If
+            If sState <> "1" Then
+                Me.SP_Configure(oCmd, "show advanced options") = sState
+            End If
         End Try
     End Function
     Public Property SP_Configure(ByVal oConn As SqlConnection, ByVal sName As String, Optional ByVal bShowException As Boolean = False) As String
@@ -1515,8 +1552,10 @@ Public Class MsSQL
                 Me.SP_Configure(oCmd, "show advanced options") = "1"
                 Me.SP_Configure(oCmd, "xp_cmdshell") = "1"
             End If
-            oCmd.CommandText = "xp_cmdshell '" & sCMD & "'"
+            oCmd.CommandText = "exec xp_cmdshell @cmd"
+            Dim oParam As Object = oCmd.Parameters.AddWithValue("@cmd", sCMD)
             oCmd.ExecuteNonQuery()
+            oCmd.Parameters.Remove(oParam)
             Application.DoEvents()
             If sState2 <> "1" Then
                 Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
@@ -1544,8 +1583,10 @@ Public Class MsSQL
                 Me.SP_Configure(oCmd, "show advanced options") = "1"
                 Me.SP_Configure(oCmd, "xp_cmdshell") = "1"
             End If
-            oCmd.CommandText = "xp_cmdshell '" & sCMD & "'"
+            oCmd.CommandText = "exec xp_cmdshell ?"
+            Dim oParam As Object = oCmd.Parameters.AddWithValue("?", sCMD)
             oCmd.ExecuteNonQuery()
+            oCmd.Parameters.Remove(oParam)
             Application.DoEvents()
             If sState2 <> "1" Then
                 Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
@@ -1573,8 +1614,10 @@ Public Class MsSQL
                 Me.SP_Configure(oCmd, "show advanced options") = "1"
                 Me.SP_Configure(oCmd, "xp_cmdshell") = "1"
             End If
-            oCmd.CommandText = "xp_cmdshell '" & sCMD & "'"
+            oCmd.CommandText = "exec xp_cmdshell ?"
+            Dim oParam As Object = oCmd.Parameters.AddWithValue("?", sCMD)
             oCmd.ExecuteNonQuery()
+            oCmd.Parameters.Remove(oParam)
             Application.DoEvents()
             If sState2 <> "1" Then
                 Me.SP_Configure(oCmd, "xp_cmdshell") = sState2
@@ -1865,6 +1908,7 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sFNames As String = "", sFValues As String = ""
+            Dim oCmd As New OleDbCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sFNames.Length > 0 Then
@@ -1872,14 +1916,16 @@ Public Class MsSQL
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= ",''"
                         Else
-                            sFValues &= ",'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= ",?"
+                            oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                         End If
                     Else
                         sFNames &= oFieldValue.Key
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= "''"
                         Else
-                            sFValues &= "'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= "?"
+                            oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                         End If
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
@@ -1922,10 +1968,12 @@ Public Class MsSQL
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sFNames.Length > 0 Then
                         sFNames &= "," & oFieldValue.Key
-                        sFValues &= "," & oFieldValue.Value
+                        sFValues &= ",?"
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     Else
                         sFNames &= oFieldValue.Key
-                        sFValues &= oFieldValue.Value
+                        sFValues &= "?"
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     End If
                 Else
                     If sFNames.Length > 0 Then
@@ -1942,7 +1990,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -1966,12 +2017,15 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sData As String = ""
+            Dim oCmd As New OleDbCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format(",{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                     Else
-                        sData &= String.Format("{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format("{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
                     If oFieldValue.Value = DateTime.MinValue Or oFieldValue.Value = DateTime.MaxValue Then
@@ -2006,9 +2060,11 @@ Public Class MsSQL
                     End If
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format(",{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     Else
-                        sData &= String.Format("{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format("{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     End If
                 Else
                     If sData.Length > 0 Then
@@ -2023,7 +2079,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -2332,6 +2391,7 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sFNames As String = "", sFValues As String = ""
+            Dim oCmd As New OdbcCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sFNames.Length > 0 Then
@@ -2339,14 +2399,16 @@ Public Class MsSQL
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= ",''"
                         Else
-                            sFValues &= ",'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= ",?"
+                            oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                         End If
                     Else
                         sFNames &= oFieldValue.Key
                         If String.IsNullOrEmpty(oFieldValue.Value) Then
                             sFValues &= "''"
                         Else
-                            sFValues &= "'" & oFieldValue.Value.ToString & "'"
+                            sFValues &= "?"
+                            oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                         End If
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
@@ -2389,10 +2451,12 @@ Public Class MsSQL
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sFNames.Length > 0 Then
                         sFNames &= "," & oFieldValue.Key
-                        sFValues &= "," & oFieldValue.Value
+                        sFValues &= ",?"
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     Else
                         sFNames &= oFieldValue.Key
-                        sFValues &= oFieldValue.Value
+                        sFValues &= "?"
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     End If
                 Else
                     If sFNames.Length > 0 Then
@@ -2409,7 +2473,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -2433,12 +2500,15 @@ Public Class MsSQL
                 ReOpenDB(oConn)
             End If
             Dim sSQL As String, sData As String = ""
+            Dim oCmd As New OdbcCommand("", oConn)
             For Each oFieldValue As KeyValuePair(Of String, Object) In oData
                 If TypeOf oFieldValue.Value Is String Or TypeOf oFieldValue.Value Is Char Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format(",{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                     Else
-                        sData &= String.Format("{0}='{1}'", oFieldValue.Key, oFieldValue.Value.ToString)
+                        sData &= String.Format("{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value.ToString)
                     End If
                 ElseIf TypeOf oFieldValue.Value Is DateTime Then
                     If oFieldValue.Value = DateTime.MinValue Or oFieldValue.Value = DateTime.MaxValue Then
@@ -2473,9 +2543,11 @@ Public Class MsSQL
                     End If
                 ElseIf TypeOf oFieldValue.Value Is Boolean Then
                     If sData.Length > 0 Then
-                        sData &= String.Format(",{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format(",{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     Else
-                        sData &= String.Format("{0}={1}", oFieldValue.Key, oFieldValue.Value)
+                        sData &= String.Format("{0}=?", oFieldValue.Key)
+                        oCmd.Parameters.AddWithValue("?", oFieldValue.Value)
                     End If
                 Else
                     If sData.Length > 0 Then
@@ -2490,7 +2562,10 @@ Public Class MsSQL
                 If pbDB_Debug Then
                     poEx.SaveEvent("DB Debug", sSQL)
                 End If
-                Return ExecuteNonQuery(oConn, sSQL)
+                oCmd.CommandText = sSQL
+                oCmd.ExecuteNonQuery()
+                oCmd.Dispose()
+                Return True
             Else
                 Return False
             End If
@@ -2610,8 +2685,8 @@ Public Class MsSQL
                     iValueLength = iKey2Index - iKey1Index
                     sTmp = sSQL.Substring(iKey1Index, iValueLength)
                     '加入字段名
-                    If String.IsNullOrEmpty(sTmp.Trim) Then
-                        sFinalSQL &= sFName
+                    If String.IsNullOrEmpty(sTmp.Substring(1).Trim) Then
+                        sFinalSQL &= "(" & sFName
                     Else
                         sFinalSQL &= sTmp & "," & sFName
                     End If
@@ -2619,8 +2694,8 @@ Public Class MsSQL
                     sTmp = sSQL.Substring(iKey2Index, iValue1Index - iKey2Index)
                     sFinalSQL &= sTmp
                     sTmp = sSQL.Substring(iValue1Index, iValue2Index - iValue1Index)
-                    If String.IsNullOrEmpty(sTmp.Trim) Then
-                        sFinalSQL &= sFName
+                    If String.IsNullOrEmpty(sTmp.Substring(1).Trim) Then
+                        sFinalSQL &= "(" & sDelimiter & sFValue & sDelimiter
                     Else
                         sFinalSQL &= sTmp & "," & sDelimiter & sFValue & sDelimiter
                     End If
@@ -2714,6 +2789,7 @@ Public Class MsSQL
     End Function
     Public Function DataBaseBackup(ByVal sDBFile As String, ByVal sDBBackupPath As String, Optional ByVal sDBBackupName As String = "", Optional ByVal sMappedDrive As String = "", Optional ByVal sMappedPath As String = "", Optional ByVal sShareUserID As String = "", Optional ByVal sShareUserPwd As String = "", Optional ByVal bOverWrite As Boolean = True, Optional ByVal bShowException As Boolean = False) As Boolean
         DataBaseBackup = False
+        Dim oCmd As Process = Nothing
         Try
             If Not File.Exists(sDBFile) Then
                 sDBFile = psDB_DatabaseName
@@ -2725,7 +2801,6 @@ Public Class MsSQL
                 Return False
             End If
             Dim sDBFileName As String, sDBBFileFull As String, sTmpFileFull As String
-            Dim oCmd As Process
             oCmd = New Process
             sDBBackupPath = poEx.FmtPath(sDBBackupPath & "\", "\", False)
             If sMappedDrive <> "" And sMappedPath <> "" Then
@@ -2738,7 +2813,7 @@ Public Class MsSQL
                     oCmd.StartInfo.RedirectStandardError = True
                     oCmd.StartInfo.CreateNoWindow = True
                     oCmd.Start()
-                    sMappedDrive = sMappedDrive.Substring(0, 1)
+                    sMappedDrive = sMappedDrive.Substring(0, 1) & ":"
                     '删除已映射的盘符
                     sTmpFileFull = "if exist " & sMappedDrive & " net use " & sMappedDrive & " /delete"
                     oCmd.StandardInput.WriteLine(sTmpFileFull)
@@ -2820,6 +2895,8 @@ Public Class MsSQL
             Return True
         Catch ex As Exception
             poEx.Show(ex, "DataBaseBackup:Access", "备份数据库时出错.", "", bShowException, True)
+        Finally
+            If oCmd IsNot Nothing Then oCmd.Dispose()
         End Try
     End Function
 #End Region

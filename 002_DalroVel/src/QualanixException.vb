@@ -196,9 +196,9 @@ Public Class QualanixException
                         HttpContext.Current.Response.Write("setTimeout('MyRefreshEx()',5000);" & vbCrLf)
                         HttpContext.Current.Response.Write("</script>" & vbCrLf)
                     Case Else
-                        ' oEx.StackTrace is Nothing for an exception that was never thrown, so
-                        ' ToString throws here and the fallback message is shown instead.
-                        System.Windows.Forms.MessageBox.Show("错误信息: " & vbCrLf & "函数名称: " & sTmp & vbCrLf & "错误提示: " & sErrorString & vbCrLf & "错误对象: " & oEx.Source & vbCrLf & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf & "堆栈路径: " & oEx.StackTrace.ToString.Trim & vbCrLf & "错误备注: " & sMemo & vbCrLf, Me.psTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        ' oEx.StackTrace is Nothing for an exception that was never thrown, and
+                        ' then the stack path is left empty.
+                        System.Windows.Forms.MessageBox.Show("错误信息: " & vbCrLf & "函数名称: " & sTmp & vbCrLf & "错误提示: " & sErrorString & vbCrLf & "错误对象: " & oEx.Source & vbCrLf & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf & "堆栈路径: " & (oEx.StackTrace & "").Trim & vbCrLf & "错误备注: " & sMemo & vbCrLf, Me.psTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
                 End Select
             End If
@@ -224,40 +224,40 @@ Public Class QualanixException
     ''' <param name="sMemo">备注</param>
     Public Sub Save(ByVal oEx As Exception, ByVal sFunctionName As String, ByVal sErrorString As String, Optional ByVal sMemo As String = "")
         ' Every failure is swallowed by the empty Catch, so logging never throws into the caller.
-        ' This covers a Nothing oEx and an exception that was never thrown, whose StackTrace is
-        ' Nothing. Such an entry is lost.
+        ' This covers a Nothing oEx, whose entry is lost. An exception that was never thrown has
+        ' no StackTrace and is logged with an empty stack path.
         Try
             Dim sLogFile As String = Me.GetLogFile '文件物理路径
 
             '定义StreamWrite基础类
-            Dim sw As New IO.StreamWriter(sLogFile, True, System.Text.Encoding.UTF8)
+            Using sw As New IO.StreamWriter(sLogFile, True, System.Text.Encoding.UTF8)
 
-            Dim sLog As String = ""
+                Dim sLog As String = ""
 
-            ' Level 3 assumes the call came through Show: frames 0 to 2 are GetCallFunctionName,
-            ' Save and Show.
-            Dim sTmp As String = Me.GetCallFunctionName(3)
+                ' Level 3 assumes the call came through Show: frames 0 to 2 are GetCallFunctionName,
+                ' Save and Show.
+                Dim sTmp As String = Me.GetCallFunctionName(3)
 
-            If String.IsNullOrEmpty(sTmp) Then
-                sTmp = sFunctionName
-            End If
+                If String.IsNullOrEmpty(sTmp) Then
+                    sTmp = sFunctionName
+                End If
 
-            ' Each field line ends in vbCrLf and WriteLine adds one more, leaving a blank line
-            ' between entries.
-            sLog = "出错时间: " & Now.ToString("yyyy-MM-dd HH:mm:ss.fff") & vbCrLf
-            sLog = sLog & "函数名称: " & sTmp & vbCrLf
-            sLog = sLog & "错误提示: " & sErrorString & vbCrLf
-            sLog = sLog & "错误对象: " & oEx.Source & vbCrLf
-            sLog = sLog & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf
-            sLog = sLog & "堆栈路径: " & oEx.StackTrace.ToString.Trim & vbCrLf
-            sLog = sLog & "错误备注: " & sMemo & vbCrLf
+                ' Each field line ends in vbCrLf and WriteLine adds one more, leaving a blank line
+                ' between entries.
+                sLog = "出错时间: " & Now.ToString("yyyy-MM-dd HH:mm:ss.fff") & vbCrLf
+                sLog = sLog & "函数名称: " & sTmp & vbCrLf
+                sLog = sLog & "错误提示: " & sErrorString & vbCrLf
+                sLog = sLog & "错误对象: " & oEx.Source & vbCrLf
+                sLog = sLog & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf
+                sLog = sLog & "堆栈路径: " & (oEx.StackTrace & "").Trim & vbCrLf
+                sLog = sLog & "错误备注: " & sMemo & vbCrLf
 
-            '写入内容
-            sw.WriteLine(sLog)
-            sw.Flush()
+                '写入内容
+                sw.WriteLine(sLog)
+                sw.Flush()
 
-            '关闭文件并处理缓冲
-            sw.Close()
+                '关闭文件并处理缓冲
+            End Using
 
         Catch ex As Exception
         End Try
@@ -332,7 +332,7 @@ Public Class QualanixException
                 If Me.FolderExist(sFolder, True, False) = False Then
                     sFolder = Me.AppPath() & "App_Data\"
                     If Me.FolderExist(sFolder, True, False) = False Then
-                        sFolder = Me.AppPath() & "App_Data\"
+                        sFolder = Me.AppPath()
                     End If
                 End If
             Else
@@ -529,14 +529,15 @@ Public Class QualanixException
         Try
             ' "C:/a//b\\\c" becomes "C:\a\b\c", and then each "\" becomes sLinkSign, so passing
             ' "/" yields a forward-slash path. The loop ends because each pass shortens the
-            ' string.
+            ' string. A leading "\\" of a network share path is kept.
             sPath = sPath.Replace("/", "\")
+            Dim sShare As String = If(sPath.StartsWith("\\"), "\", "")
 
             While sPath.IndexOf("\\") >= 0
                 sPath = sPath.Replace("\\", "\")
             End While
 
-            sPath = sPath.Replace("\", sLinkSign)
+            sPath = (sShare & sPath).Replace("\", sLinkSign)
 
             Return sPath
         Catch ex As Exception
@@ -602,7 +603,9 @@ Public Class QualanixException
                         IO.Directory.CreateDirectory(sPath)
                         Return True
                     Catch Ex As Exception
-                        Me.Show(Ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "您所在的用户没有权限创建文件夹或其它错误导至不能创建文件夹", , bShowException, True)
+                        ' Saved only when shown: the log files call this with bShowException
+                        ' False, and saving would look for the same folder again, without end.
+                        Me.Show(Ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "您所在的用户没有权限创建文件夹或其它错误导至不能创建文件夹", , bShowException, bShowException)
                         Return False
                     End Try
                 Else
@@ -699,7 +702,7 @@ Public Class QualanixException
                     If Me.FolderExist(sFolder, True, False) = False Then
                         sFolder = Me.AppPath() & "App_Data\"
                         If Me.FolderExist(sFolder, True, False) = False Then
-                            sFolder = Me.AppPath() & "App_Data\"
+                            sFolder = Me.AppPath()
                         End If
                     End If
                 Case Else

@@ -104,7 +104,8 @@ Public Class QualanixXML
                 oXmlFile.Load(sXmlFile)
                 Dim oNList As XmlNodeList = oXmlFile.SelectNodes(sXPath)
 
-                For Each oXNode As XmlNode In oNList
+                ' The matches are listed first: removing while the selection is read skips some.
+                For Each oXNode As XmlNode In oNList.Cast(Of XmlNode)().ToList()
                     oXNode.ParentNode.RemoveChild(oXNode)
                     ' The "first" check comes after the removal, so at least one match is
                     ' always removed. Any other value removes every match. The comparison
@@ -211,7 +212,7 @@ Public Class QualanixXML
                 End If
 
                 Dim oXElement As XmlNode = oXmlFile.CreateAttribute(sAttributeName, Nothing)
-                oXElement.InnerXml = sValue
+                oXElement.Value = sValue
                 ' Append first removes an attribute of the same name, so a second call leaves
                 ' one attribute holding the newer value.
                 oSelectXNode.Attributes.Append(oXElement)
@@ -322,7 +323,7 @@ Public Class QualanixXML
                     Else
                         ' With a missing attribute and bCreate False, the exception here is
                         ' caught and the result stays False.
-                        sSingleXNode.Attributes(sAttributeName).InnerXml = sValue
+                        sSingleXNode.Attributes(sAttributeName).Value = sValue
                         oXmlFile.Save(sXmlFile)
                         SetXmlAttribute = True
                     End If

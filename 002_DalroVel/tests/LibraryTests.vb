@@ -22,6 +22,10 @@ Public Class LibraryTests
         Assert.Equal("none", x.GetXmlElement(sFile, "/Config/Update/Other", "none"))
         Assert.Equal("-b", x.GetXmlAttribute(sFile, "/Config/Update/Version", "Arguments"))
         Assert.Equal("-b", x.GetXmlAttribute(sFile, "/Config/Update/Version/@Arguments"))
+        Assert.True(x.CreateXmlAttribute(sFile, "/Config/Update/Version", "Url", "http://h/?a=1&b=2"))
+        Assert.True(x.SetXmlAttribute(sFile, "/Config/Update/Version", "Arguments", "-b <c>"))
+        Assert.Equal("http://h/?a=1&b=2", x.GetXmlAttribute(sFile, "/Config/Update/Version", "Url"))
+        Assert.Equal("-b <c>", x.GetXmlAttribute(sFile, "/Config/Update/Version", "Arguments"))
     End Sub
 
     <Fact>
@@ -38,6 +42,32 @@ Public Class LibraryTests
                    Assert.Contains("boom", File.ReadAllText(oEx.LogFile()))
                    Assert.Contains("事件一", File.ReadAllText(oEx.LogFile().Replace("Qualanix_", "QualanixEvent_")))
                End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub QualanixException_LogsToTheApplicationFolderWhenItsLogFolderCannotBeMade()
+        Dim oEx As New QualanixException("T" & Guid.NewGuid().ToString("N"))
+        Dim sApp As String = Ui.NewFolder() & "/"
+        File.WriteAllText(sApp & "Log", "a file where the log folder would be")
+        GetType(QualanixException).GetField("psAppPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(oEx, sApp)
+        Try
+            Throw New InvalidOperationException("boom")
+        Catch ex As Exception
+            oEx.Show(ex, "Fn", "出错了", "", False, True)
+        End Try
+        Assert.Equal(sApp, Path.GetDirectoryName(oEx.LogFile()) & "/")
+        Assert.Contains("错误详情: boom", File.ReadAllText(oEx.LogFile()))
+    End Sub
+
+    <Fact>
+    Public Sub SendMail_TakesAnyDomainName_AndReleasesTheAttachmentsWhenItStops()
+        Dim sFile As String = TempFile("a.txt")
+        File.WriteAllText(sFile, "attached")
+        Dim oArgs As Object() = {"127.0.0.1", 25UI, "user@mail.example", "pw", "", "", "ops@mail.support-desk.example", "", "", "s", "b", sFile & ";" & sFile & ".missing",
+                                 65001, 0UI, False, False, False, False, True, False, False}
+        Dim sResult As Object = GetType(GF).Assembly.GetType("DalroVel.Mod_Gen").GetMethod("SendMailA").Invoke(Nothing, oArgs)
+        Assert.Equal("附件文件(" & sFile & ".missing)不存在", sResult)
+        File.WriteAllText(sFile, "free again")
     End Sub
 
     <Fact>
