@@ -247,19 +247,15 @@ namespace RenmeBex
         {
             try
             {
-                Thread thrDisplayLog = new Thread(delegate ()
+                rtxtLog.BeginInvoke(new MethodInvoker(delegate ()//按调用顺序排队显示
                 {
-                    rtxtLog.Invoke(new MethodInvoker(delegate ()
+                    rtxtLog.AppendText(sLog);
+                    if (bNewLine)
                     {
-                        rtxtLog.AppendText(sLog);
-                        if (bNewLine)
-                        {
-                            rtxtLog.AppendText("\n");
-                        }
-                        rtxtLog.ScrollToCaret();
-                    }));
-                });
-                thrDisplayLog.Start();
+                        rtxtLog.AppendText("\n");
+                    }
+                    rtxtLog.ScrollToCaret();
+                }));
                 poPuHuoLog.Save(sLog);
             }
             catch (Exception ex)
@@ -618,7 +614,7 @@ namespace RenmeBex
             Percent = 1,
             Suggested = 2
         }
-        private async void PuHuo()
+        private async Task PuHuo()
         {
             try
             {
@@ -782,7 +778,7 @@ namespace RenmeBex
                 else//指定供应商名称
                 {
                     oDriver.Navigate().GoToUrl(psDouDian_PuHuoUrl3 + psSuplier);
-                    Thread.Sleep(5000);
+                    await Task.Delay(5000);
                     oElement = GetElement(SelectorType.XPath, "//button[@type=\"button\"]/span[text()=\"我知道了\"]", true);
                     if (oElement != null)
                     {
@@ -793,14 +789,14 @@ namespace RenmeBex
                     if (oElement != null)
                     {
                         oElement.Click();
-                        Thread.Sleep(3000);
+                        await Task.Delay(3000);
                         oElement = GetElement(SelectorType.XPath, "//button[@type=\"button\"]/span[text()=\"进店\"]", true);
                         if(oElement != null)
                         {
                             DisplayLog("找到供应商：" + psSuplier + "，并进入店铺。");
                             piWindowHandles = 1;
                             oElement.Click();
-                            Thread.Sleep(5000);
+                            await Task.Delay(5000);
                         }
                         else
                         {
@@ -840,6 +836,10 @@ namespace RenmeBex
                     {
                         case "销量":
                             oElement = GetElement(SelectorType.XPath, "//button/span[text()=\"销量\"]", true);
+                            if (oElement == null)
+                            {
+                                break;
+                            }
                             oElement.Click();
                             await Task.Delay(2000);
                             if (string.Compare(psSortBy, "升序") == 0)
@@ -849,6 +849,10 @@ namespace RenmeBex
                             break;
                         case "价格":
                             oElement = GetElement(SelectorType.XPath, "//button/span[text()=\"价格\"]", true);
+                            if (oElement == null)
+                            {
+                                break;
+                            }
                             oElement.Click();
                             await Task.Delay(2000);
                             if (string.Compare(psSortBy, "降序") == 0)
@@ -858,6 +862,10 @@ namespace RenmeBex
                             break;
                         case "上架时间":
                             oElement = GetElement(SelectorType.XPath, "//button/span[text()=\"上架时间\"]", true);
+                            if (oElement == null)
+                            {
+                                break;
+                            }
                             oElement.Click();
                             await Task.Delay(2000);
                             if (string.Compare(psSortBy, "升序") == 0)
@@ -906,7 +914,7 @@ namespace RenmeBex
                     if (iTotal == 0)
                     {
                         IReadOnlyList<IWebElement> oElements = GetElements(SelectorType.XPath, "//ul[@class=\"auxo-pagination\"]/li[contains(@class,\"auxo-pagination-item\")]");
-                        if (oElements.Count > 0)
+                        if (oElements != null && oElements.Count > 0)
                         {
                             int iLastPage = 1;
                             IWebElement oLastPage = oElements.Last();
@@ -949,7 +957,7 @@ namespace RenmeBex
                 {
                     if (iTotal >= piQuantity)
                     {
-                        iTotal = piQuantity;
+                        iTotal = piQuantity + piBeginNumber - 1;//计数从开始编号之前的产品算起
                     }
                     else
                     {
@@ -987,6 +995,10 @@ namespace RenmeBex
                     }
 
                     IReadOnlyList<IWebElement> oButtons = GetElements(SelectorType.XPath, "//*[@id=\"card_list_scroll_container\"]//button/span[text()=\"去铺货\"]");
+                    if (oButtons == null)//本页没有找到去铺货按钮
+                    {
+                        continue;
+                    }
                     foreach (IWebElement oButton in oButtons.Skip(iPage == piBeginPage ? piBeginNumber - 1 : 0))//开始页跳过开始编号之前的产品
                     {
                         try
@@ -1237,6 +1249,7 @@ namespace RenmeBex
                     DisplayLog("已在铺货中，任务未完成前请不要重复操作。");
                     return;
                 }
+                pbIsPuHuoing = true;//检查后立即置位，连续点击时第二个线程不会通过检查
                 pbExitPuHuo = false;
                 try
                 {
@@ -1254,9 +1267,9 @@ namespace RenmeBex
                 {
                     DisplayLog("可能浏览器没有正常打开，请尝试先打开抖店登录页面，或者重启程序。");
                 }
-                this.Invoke(new Action(() =>
+                this.Invoke(new Action(async () =>
                 {
-                    PuHuo();
+                    await PuHuo();
                     DisplayLog("此次铺货已结束。");
                     WindowState = FormWindowState.Normal;
                 }));

@@ -51,6 +51,7 @@ namespace RenmeBex.Tests
             Find<Button>(f, "btnAutoDistribution").PerformClick();
             Assert.True(Ui.WaitFor(() => (bool)Get(f, "pbIsPuHuoing"), 60));
             Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 600));
+            Assert.True(Ui.WaitFor(() => Log(f).EndsWith("此次铺货已结束。\n"), 5));
         }
 
         [Fact]
@@ -141,6 +142,7 @@ namespace RenmeBex.Tests
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}]", Shop("/api/published"));
                     Find<TextBox>(f, "txtSuplier").Text = "2001";
                     Find<TextBox>(f, "txtBeginNumber").Text = "2";
+                    Find<TextBox>(f, "txtQuantity").Text = "2";
                     Distribute(f);
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}, {\"id\": 2, \"title\": \"商品二\", \"prices\": [\"23\"]}, {\"id\": 3, \"title\": \"商品三\", \"prices\": [\"34.5\"]}]", Shop("/api/published"));
                     f.Close();
