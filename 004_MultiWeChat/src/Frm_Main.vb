@@ -211,7 +211,7 @@ Public Class Frm_Main
             End If
             System.Diagnostics.Process.Start(sWebUrl)
         Catch ex As Exception
-
+            poEx.Show(ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "打开购买页面时出错", "", True, True)
         End Try
     End Sub
 
@@ -269,6 +269,7 @@ Public Class Frm_Main
                     psi.Arguments = "WeChat.exe Mutant _WeChat_App_Instance_Identity_Mutex_Name """ & sWxPath & """  Qualanix.MultiApp " & iNum
                     psi.WindowStyle = ProcessWindowStyle.Hidden
                     Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+                    If p IsNot Nothing Then p.Dispose()
                     System.Threading.Thread.Sleep(1000)
                     Application.DoEvents()
                 Next
