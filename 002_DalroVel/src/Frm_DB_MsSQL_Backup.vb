@@ -113,6 +113,7 @@ Friend Class Frm_DB_MsSQL_Backup
                     Me.txtBackupPath.Text = myPath
                 End If
             End If
+            myDialog.Dispose()
 
         Catch ex As Exception
             Mod_Gen.poEx.Show(System.Reflection.MethodBase.GetCurrentMethod.Name, "选择数据库备份路径时出错:" & vbCrLf & ex.Message)
