@@ -24,7 +24,7 @@ Partial Class Frm_Main
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_Main))
         Me.ssStatusBar = New System.Windows.Forms.StatusStrip
-        Me.tsslStauts = New System.Windows.Forms.ToolStripStatusLabel
+        Me.tsslStatus = New System.Windows.Forms.ToolStripStatusLabel
         Me.tsslEmail = New System.Windows.Forms.ToolStripStatusLabel
         Me.tsslVersion = New System.Windows.Forms.ToolStripStatusLabel
         Me.lblStatus = New System.Windows.Forms.Label
@@ -57,20 +57,20 @@ Partial Class Frm_Main
         '
         'ssStatusBar
         '
-        Me.ssStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslStauts, Me.tsslEmail, Me.tsslVersion})
+        Me.ssStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslStatus, Me.tsslEmail, Me.tsslVersion})
         Me.ssStatusBar.Location = New System.Drawing.Point(0, 337)
         Me.ssStatusBar.Name = "ssStatusBar"
         Me.ssStatusBar.Size = New System.Drawing.Size(608, 26)
         Me.ssStatusBar.TabIndex = 0
         Me.ssStatusBar.Text = "StatusBar"
         '
-        'tsslStauts
+        'tsslStatus
         '
-        Me.tsslStauts.Name = "tsslStauts"
-        Me.tsslStauts.Size = New System.Drawing.Size(293, 21)
-        Me.tsslStauts.Spring = True
-        Me.tsslStauts.Text = "Powered By aldavex.com"
-        Me.tsslStauts.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        Me.tsslStatus.Name = "tsslStatus"
+        Me.tsslStatus.Size = New System.Drawing.Size(293, 21)
+        Me.tsslStatus.Spring = True
+        Me.tsslStatus.Text = "Powered By aldavex.com"
+        Me.tsslStatus.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
         'tsslEmail
         '
@@ -356,7 +356,7 @@ Partial Class Frm_Main
 
     End Sub
     Friend WithEvents ssStatusBar As System.Windows.Forms.StatusStrip
-    Friend WithEvents tsslStauts As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents tsslStatus As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents tsslEmail As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents tsslVersion As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents lblStatus As System.Windows.Forms.Label

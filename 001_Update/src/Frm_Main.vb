@@ -26,7 +26,7 @@ Public Class Frm_Main
     '变量
     Dim piFilesCount As Integer = 0
     Dim pbHasNewVersion As Boolean = False
-    Dim pbUpdateComleted As Boolean = False
+    Dim pbUpdateCompleted As Boolean = False
 
     Private Enum UpdateOrders ' 升级作业内容定义
         LoadFileList = 0
@@ -38,7 +38,7 @@ Public Class Frm_Main
     Private Sub Frm_Main_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
             If psRunMainProgram = "YES" Then
-                If psMustUpdate = "YES" And pbHasNewVersion And pbUpdateComleted = False Then
+                If psMustUpdate = "YES" And pbHasNewVersion And pbUpdateCompleted = False Then
                     Exit Sub
                 End If
                 If psMainProgram <> "" And File.Exists(psMainProgram) Then                '打开主程序
@@ -303,15 +303,15 @@ Public Class Frm_Main
                 lblInstallPath.Visible = True
                 txtInstallPath.Visible = True
                 btnInstallPath.Visible = True
-                ExcuteUpdateOrders()                               '加载文件列表
+                ExecuteUpdateOrders()                               '加载文件列表
             ElseIf psNewVersion = "" Then                           '无法获取新版本
                 lblStatus.Text = "从服务器端获取软件版本号失败，可能是本地配置文件有误或服务器端未正确配置。"
             ElseIf psOldVersion = psNewVersion Then                 '版本相同，无需升级
                 lblStatus.Text = "检测完毕，未发现新版，无需升级。"
-                ExcuteOrdersAfterUpdated(False)
+                ExecuteOrdersAfterUpdated(False)
             ElseIf psOldVersion <> psNewVersion Then                '可以升级
                 If CompVersion(psOldVersion, psNewVersion) Then
-                    If ExcuteUpdateOrders() Then
+                    If ExecuteUpdateOrders() Then
                         lblStatus.Text = "软件有新版发布，是否从旧版（" & psOldVersion & "）升级至新版（" & psNewVersion & "）?"
                         btnUpdate.Enabled = True
                         pbHasNewVersion = True
@@ -346,19 +346,19 @@ Public Class Frm_Main
             End If
             ProgressBar2.Value = 0
             '开始下载升级文件列表
-            If ExcuteUpdateOrders(UpdateOrders.Download) Then
+            If ExecuteUpdateOrders(UpdateOrders.Download) Then
                 If psInstallAfterDownload = "YES" Then
-                    If ExcuteUpdateOrders(UpdateOrders.Install) Then
+                    If ExecuteUpdateOrders(UpdateOrders.Install) Then
                         '复制配置文件 
                         UpdateConfigFile()
                         Application.DoEvents()
                         lblStatus.Text = "软件更新成功！"
-                        pbUpdateComleted = True
-                        ExcuteOrdersAfterUpdated(False)
+                        pbUpdateCompleted = True
+                        ExecuteOrdersAfterUpdated(False)
                     Else
                         lblStatus.Text = "软件安装失败！"
                         If psAutoUpdate = "YES" Then
-                            ExcuteOrdersAfterUpdated(False)
+                            ExecuteOrdersAfterUpdated(False)
                         End If
                     End If
                 Else
@@ -366,13 +366,13 @@ Public Class Frm_Main
                     UpdateConfigFile()
                     Application.DoEvents()
                     lblStatus.Text = "软件更新成功！"
-                    pbUpdateComleted = True
-                    ExcuteOrdersAfterUpdated(False)
+                    pbUpdateCompleted = True
+                    ExecuteOrdersAfterUpdated(False)
                 End If
             Else
                 lblStatus.Text = "软件下载失败！"
                 If psAutoUpdate = "YES" Then
-                    ExcuteOrdersAfterUpdated(False)
+                    ExecuteOrdersAfterUpdated(False)
                 End If
             End If
         Catch ex As Exception
@@ -381,7 +381,7 @@ Public Class Frm_Main
     End Sub
 
     '运行升级指令，iOperate：0加载文件列表；1下载文件；2安装文件
-    Private Function ExcuteUpdateOrders(Optional ByVal iOperate As Integer = UpdateOrders.LoadFileList) As Boolean
+    Private Function ExecuteUpdateOrders(Optional ByVal iOperate As Integer = UpdateOrders.LoadFileList) As Boolean
         Dim bReturn As Boolean = True
         Try
             Select Case iOperate
@@ -633,10 +633,10 @@ Public Class Frm_Main
     End Sub
 
     '升级完成后执行的指令
-    Private Sub ExcuteOrdersAfterUpdated(Optional ByVal bClose As Boolean = True)
+    Private Sub ExecuteOrdersAfterUpdated(Optional ByVal bClose As Boolean = True)
         Try
             '打开文件
-            If pbHasNewVersion And pbUpdateComleted Then
+            If pbHasNewVersion And pbUpdateCompleted Then
                 If pbFirstInstall Then
                     If psFirstInstallProgram <> "" AndAlso File.Exists(psFirstInstallProgram) Then
                         Process.Start(psFirstInstallProgram, psFirstInstallProgramArguments)
