@@ -581,7 +581,7 @@ Public Class Frm_Main
         Dim objMyFile As Stream = Nothing
         Try
             '获取文件下载的URL， 新建文件，文件流
-            objHttpWebResponse = DirectCast(DirectCast(WebRequest.Create(sURL), HttpWebRequest).GetResponse, HttpWebResponse)
+            objHttpWebResponse = DirectCast(WebRequest.Create(sURL).GetResponse, HttpWebResponse)
             Dim lFileTotalLength As Long = objHttpWebResponse.ContentLength
             Dim objFileStream As Stream = objHttpWebResponse.GetResponseStream                  '读取URL
             objMyFile = New FileStream(sFileName, FileMode.Create)            '创建文件
