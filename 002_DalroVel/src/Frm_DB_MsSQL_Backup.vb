@@ -4,7 +4,7 @@ Friend Class Frm_DB_MsSQL_Backup
     ''' </summary>
     Private psTitle As String = "Qualanix Database Class"
 
-    Private Sub Frm_DatabaseBackup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Frm_DB_MsSQL_Backup_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitControls()
     End Sub
 
@@ -40,10 +40,10 @@ Friend Class Frm_DB_MsSQL_Backup
             Me.chkOverWrite.Checked = True
 
             '读取数据库配置信息并填写相关项
-            Dim myXXX As String = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_SaveBackupConfig", "0", False)
+            Dim sValue As String = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_SaveBackupConfig", "0", False)
             ' A missing or "0" Bak_SaveBackupConfig leaves the loop early through Exit Try, so the
             ' form keeps the defaults set above and none of the saved values are loaded.
-            If myXXX = "0" Then
+            If sValue = "0" Then
                 Me.chkSaveBackupConfig.Checked = False
                 Exit Try
             Else
@@ -51,42 +51,42 @@ Friend Class Frm_DB_MsSQL_Backup
             End If
             Me.txtBackupPath.Text = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_BackupPath", "", False)
             Me.txtBackupName.Text = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_BackupName", "", False)
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_MappedDrive", "", False).ToUpper
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_MappedDrive", "", False).ToUpper
             ' Only a stored value that sorts between "A:" and "Z:" is applied; anything else keeps
             ' the blank entry selected.
-            If myXXX >= "A:" And myXXX <= "Z:" Then
-                Me.cboMappedDrive.Text = myXXX
+            If sValue >= "A:" And sValue <= "Z:" Then
+                Me.cboMappedDrive.Text = sValue
             End If
             Me.txtMappedPath.Text = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_MappedPath", "", False)
             Me.txtShareUserID.Text = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_ShareUserID", "", False)
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_ShareUserPwd", "", False)
-            If myXXX <> "" Then
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_ShareUserPwd", "", False)
+            If sValue <> "" Then
                 ' This reverses the save order: DeDesA first, then DeCrypt1. An empty stored value
                 ' leaves the password box blank instead of decrypting.
-                Me.txtShareUserPwd.Text = Mod_Crypt.DeCrypt1(Mod_Crypt.DeDesA(myXXX, Mod_DB.psDB_CryptKey, False))
+                Me.txtShareUserPwd.Text = Mod_Crypt.DeCrypt1(Mod_Crypt.DeDesA(sValue, Mod_DB.psDB_CryptKey, False))
             End If
             ' Missing keys take the default given here: checksum on, differential, compression and
             ' overwrite off.
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_CheckSum", "1", False)
-            If myXXX = "0" Then
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_CheckSum", "1", False)
+            If sValue = "0" Then
                 Me.chkCheckSum.Checked = False
             Else
                 Me.chkCheckSum.Checked = True
             End If
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_Differential", "0", False)
-            If myXXX = "0" Then
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_Differential", "0", False)
+            If sValue = "0" Then
                 Me.chkDifferential.Checked = False
             Else
                 Me.chkDifferential.Checked = True
             End If
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_Compression", "0", False)
-            If myXXX = "0" Then
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_Compression", "0", False)
+            If sValue = "0" Then
                 Me.chkCompression.Checked = False
             Else
                 Me.chkCompression.Checked = True
             End If
-            myXXX = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_OverWrite", "0", False)
-            If myXXX = "0" Then
+            sValue = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_OverWrite", "0", False)
+            If sValue = "0" Then
                 Me.chkOverWrite.Checked = False
             Else
                 Me.chkOverWrite.Checked = True
@@ -168,7 +168,7 @@ Friend Class Frm_DB_MsSQL_Backup
         '变更配置文件
         Try
             If IO.File.Exists(Mod_DB.psDB_ConfigFile) Then
-                Dim myXXX As String = ""
+                Dim sValue As String = ""
 
                 Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_BackupPath", Me.txtBackupPath.Text.Trim, True, False)
                 Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_BackupName", Me.txtBackupName.Text, True, False)
@@ -179,35 +179,35 @@ Friend Class Frm_DB_MsSQL_Backup
                 ' The load path undoes this in reverse order, so both sides must change together.
                 Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_ShareUserPwd", Mod_Crypt.EnDesA(Mod_Crypt.EnCrypt1(Me.txtShareUserPwd.Text), Mod_DB.psDB_CryptKey, False), True, False)
                 If Me.chkCheckSum.Checked = True Then
-                    myXXX = "1"
+                    sValue = "1"
                 Else
-                    myXXX = "0"
+                    sValue = "0"
                 End If
-                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_CheckSum", myXXX, True, False)
+                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_CheckSum", sValue, True, False)
                 If Me.chkDifferential.Checked = True Then
-                    myXXX = "1"
+                    sValue = "1"
                 Else
-                    myXXX = "0"
+                    sValue = "0"
                 End If
-                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_Differential", myXXX, True, False)
+                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_Differential", sValue, True, False)
                 If Me.chkCompression.Checked = True Then
-                    myXXX = "1"
+                    sValue = "1"
                 Else
-                    myXXX = "0"
+                    sValue = "0"
                 End If
-                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_Compression", myXXX, True, False)
+                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_Compression", sValue, True, False)
                 If Me.chkOverWrite.Checked = True Then
-                    myXXX = "1"
+                    sValue = "1"
                 Else
-                    myXXX = "0"
+                    sValue = "0"
                 End If
-                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_OverWrite", myXXX, True, False)
+                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_OverWrite", sValue, True, False)
                 If Me.chkSaveBackupConfig.Checked = True Then
-                    myXXX = "1"
+                    sValue = "1"
                 Else
-                    myXXX = "0"
+                    sValue = "0"
                 End If
-                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_SaveBackupConfig", myXXX, True, False)
+                Mod_Gen.poXML.SetXmlElement(Mod_DB.psDB_ConfigFile, "/DB", "Bak_SaveBackupConfig", sValue, True, False)
 
             End If
 

@@ -49,14 +49,14 @@ Public Class GF
             Dim wwr As WebRequest = WebRequest.Create(UrlAddParameterA(sURL, sParam))
             wwr.Method = "GET"
             Dim WResp As WebResponse = wwr.GetResponse
-            Dim strReslut As String = ""
+            Dim strResult As String = ""
             If CType(WResp, HttpWebResponse).StatusCode = HttpStatusCode.OK Then
                 Dim sr As New StreamReader(WResp.GetResponseStream, Encoding.UTF8)
-                strReslut = sr.ReadToEnd()
+                strResult = sr.ReadToEnd()
                 sr.Close()
             End If
             WResp.Close()
-            Return strReslut
+            Return strResult
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "以GET方式从服务器取数据时出错", "", bShowException, True)
             Return ""
@@ -64,9 +64,9 @@ Public Class GF
     End Function
 
     '功能：给网址加上参数
-    Public Function UrlAddParameter(ByVal sUrl As String, ByVal sParamenter As String, Optional ByVal bShowException As Boolean = False) As String
+    Public Function UrlAddParameter(ByVal sUrl As String, ByVal sParameter As String, Optional ByVal bShowException As Boolean = False) As String
         If Not poRegister.IsInitState() Then Return ""
-        Return UrlAddParameterA(sUrl, sParamenter, bShowException)
+        Return UrlAddParameterA(sUrl, sParameter, bShowException)
     End Function
 
     '功能：读注册表的值，没有时返回默认值

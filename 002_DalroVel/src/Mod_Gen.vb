@@ -87,9 +87,9 @@ Module Mod_Gen
 
     '功能：判断邮件地址
     Private Function IsMailAddress(ByVal sEmail As String, Optional ByVal bShowException As Boolean = False) As Boolean
-        Dim sFromat As String = "([\.a-zA-Z0-9_-]){2,10}@([a-zA-Z0-9_-])+(\.([a-zA-Z0-9-])+){1,4}$"
+        Dim sFormat As String = "([\.a-zA-Z0-9_-]){2,10}@([a-zA-Z0-9_-])+(\.([a-zA-Z0-9-])+){1,4}$"
         Try
-            Return System.Text.RegularExpressions.Regex.IsMatch(sEmail, sFromat)
+            Return System.Text.RegularExpressions.Regex.IsMatch(sEmail, sFormat)
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "判断邮件地址时出错", "", bShowException, True)
             Return False
@@ -98,13 +98,13 @@ Module Mod_Gen
 
     '功能：发送邮件
     '返回：成功发送返回"$True$"，发送出错返回"$False$"，参数错误返回错误原因
-    Public Function SendMailA(ByVal sSmtpHost As String, ByVal iSmtpPort As UInt32, ByVal sSmtpAccount As String, ByVal sSmtpPassword As String, ByVal sFromAddress As String, ByVal sFromName As String, ByVal sToAddress As String, ByVal sBCCAddress As String, ByVal sCCAddress As String, ByVal sSubject As String, ByVal sBody As String, Optional ByVal sAttachments As String = "", Optional ByVal iCode As Int32 = 65001, Optional ByVal iPriority As UInt32 = 0, Optional ByVal bIsHTML As Boolean = False, Optional ByVal bEnableSSL As Boolean = False, Optional ByVal bReturnReceipt As Boolean = False, Optional ByVal bShiledHead As Boolean = False, Optional ByVal bUseDefaultCredentials As Boolean = True, Optional ByVal bShowException As Boolean = False, Optional ByVal bSaveException As Boolean = False) As String
+    Public Function SendMailA(ByVal sSmtpHost As String, ByVal iSmtpPort As UInt32, ByVal sSmtpAccount As String, ByVal sSmtpPassword As String, ByVal sFromAddress As String, ByVal sFromName As String, ByVal sToAddress As String, ByVal sBCCAddress As String, ByVal sCCAddress As String, ByVal sSubject As String, ByVal sBody As String, Optional ByVal sAttachments As String = "", Optional ByVal iCode As Int32 = 65001, Optional ByVal iPriority As UInt32 = 0, Optional ByVal bIsHTML As Boolean = False, Optional ByVal bEnableSSL As Boolean = False, Optional ByVal bReturnReceipt As Boolean = False, Optional ByVal bShieldHead As Boolean = False, Optional ByVal bUseDefaultCredentials As Boolean = True, Optional ByVal bShowException As Boolean = False, Optional ByVal bSaveException As Boolean = False) As String
         'iCode：65001 服务器unicode编码，其他 简体中文
         'iPriority：邮件优先级，0 普通，1 低，2 高
         'bIsHTML：邮件内容是否使用HTML
         'bEnableSSL：是否启用SSL加密连接
         'bReturnReceipt：是否需要回执
-        'bShiledHead：是否屏蔽HEAD信息
+        'bShieldHead：是否屏蔽HEAD信息
         'bUseDefaultCredentials：是否使用登录信息安全验证，即用outlook登录用户名和密码发邮件，如果进行安全验证，则必须提供用户名密码，否则无法通过验证。
         Dim mMail As New MailMessage()
         Dim mSmtp As New SmtpClient()
@@ -231,7 +231,7 @@ Module Mod_Gen
                 mMail.Headers.Add("ReturnReceipt", "1")
             End If
 
-            If bShiledHead Then '屏蔽HEAD信息
+            If bShieldHead Then '屏蔽HEAD信息
                 mMail.Headers.Add("X-Mailer", "Tom")
                 mMail.Headers.Add("X-Priority", "3")
                 mMail.Headers.Add("X-MSMail-Priority", "Normal")
@@ -398,18 +398,18 @@ Module Mod_Gen
             newStream.Close()
             'Get Response  
             Dim WResp As WebResponse = wwr.GetResponse
-            Dim strReslut As String = ""
+            Dim strResult As String = ""
             'Get a stream from response  
             If CType(WResp, HttpWebResponse).StatusCode = HttpStatusCode.OK Then
                 newStream = WResp.GetResponseStream
                 Dim sr As New StreamReader(newStream)
                 'Read in stream
-                strReslut = sr.ReadToEnd()
+                strResult = sr.ReadToEnd()
                 sr.Close()
                 newStream.Close()
             End If
             WResp.Close()
-            Return strReslut
+            Return strResult
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "以POST方式提交数据给服务器时出错", "", bShowException, bSaveException)
             Return ""
@@ -417,15 +417,15 @@ Module Mod_Gen
     End Function
 
     '功能：给网址加上参数
-    Public Function UrlAddParameterA(ByVal sUrl As String, ByVal sParamenter As String, Optional ByVal bShowException As Boolean = False) As String
+    Public Function UrlAddParameterA(ByVal sUrl As String, ByVal sParameter As String, Optional ByVal bShowException As Boolean = False) As String
         UrlAddParameterA = sUrl
         Try
             ' An existing "?" means a query is present, so "&" is used. E.g. "x.aspx?a=1" + "b=2"
-            ' gives "x.aspx?a=1&b=2". sParamenter is not encoded.
+            ' gives "x.aspx?a=1&b=2". sParameter is not encoded.
             If sUrl.IndexOf("?") >= 0 Then
-                UrlAddParameterA = sUrl & "&" & sParamenter
+                UrlAddParameterA = sUrl & "&" & sParameter
             Else
-                UrlAddParameterA = sUrl & "?" & sParamenter
+                UrlAddParameterA = sUrl & "?" & sParameter
             End If
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "给网址加上参数时出错", "", bShowException, True)
@@ -452,18 +452,18 @@ Module Mod_Gen
             newStream.Close()
             'Get Response  
             Dim WResp As WebResponse = wwr.GetResponse
-            Dim strReslut As String = ""
+            Dim strResult As String = ""
             'Get a stream from response  
             If CType(WResp, HttpWebResponse).StatusCode = HttpStatusCode.OK Then
                 newStream = WResp.GetResponseStream
                 Dim sr As New StreamReader(newStream)
                 'Read in stream
-                strReslut = sr.ReadToEnd()
+                strResult = sr.ReadToEnd()
                 sr.Close()
                 newStream.Close()
             End If
             WResp.Close()
-            Return strReslut
+            Return strResult
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodInfo.GetCurrentMethod.Name, "以POST方式提交数据给服务器时出错", "", bShowException, bSaveException)
             Return ""

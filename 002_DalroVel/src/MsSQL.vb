@@ -276,18 +276,18 @@ Public Class MsSQL
     End Sub
 
 #Region "=========== 常用 ============="
-    Public Function FmtFV(ByRef oField As Object, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function FmtFV(ByRef oField As Object, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If IsDBNull(oField) Then
-                Return sDefaulfValue
+                Return sDefaultValue
             End If
             If oField Is Nothing Then
-                Return sDefaulfValue
+                Return sDefaultValue
             End If
             Return oField.ToString
         Catch ex As Exception
             poEx.Show(ex, Reflection.MethodBase.GetCurrentMethod().Name, "格式化字段内容时出错", "", bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
     Public Function EnEscapeChars(ByVal sValue As String) As String
@@ -316,40 +316,40 @@ Public Class MsSQL
             Return sValue
         End Try
     End Function
-    Public Function GetDatabaseVersion(ByRef oConn As SqlConnection, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function GetDatabaseVersion(ByRef oConn As SqlConnection, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State = ConnectionState.Open Then
                 Return oConn.ServerVersion.ToString
             Else
-                Return sDefaulfValue
+                Return sDefaultValue
             End If
         Catch ex As Exception
             poEx.Show(ex, Reflection.MethodBase.GetCurrentMethod().Name, "获取数据库版本号时出错", "", bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
-    Public Function GetDatabaseVersion(ByRef oConn As OleDbConnection, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function GetDatabaseVersion(ByRef oConn As OleDbConnection, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State = ConnectionState.Open Then
                 Return oConn.ServerVersion.ToString
             Else
-                Return sDefaulfValue
+                Return sDefaultValue
             End If
         Catch ex As Exception
             poEx.Show(ex, Reflection.MethodBase.GetCurrentMethod().Name, "获取数据库版本号时出错", "", bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
-    Public Function GetDatabaseVersion(ByRef oConn As OdbcConnection, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function GetDatabaseVersion(ByRef oConn As OdbcConnection, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State = ConnectionState.Open Then
                 Return oConn.ServerVersion.ToString
             Else
-                Return sDefaulfValue
+                Return sDefaultValue
             End If
         Catch ex As Exception
             poEx.Show(ex, Reflection.MethodBase.GetCurrentMethod().Name, "获取数据库版本号时出错", "", bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
     Public Function GetDatabaseDriver() As String
@@ -446,14 +446,14 @@ Public Class MsSQL
             Return Nothing
         End Try
     End Function
-    Public Function ExecuteScalar(ByRef oConn As SqlConnection, ByVal sSQL As String, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function ExecuteScalar(ByRef oConn As SqlConnection, ByVal sSQL As String, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State <> ConnectionState.Open Then
                 ReOpenDB(oConn)
             End If
             Dim oCmd As New SqlCommand(sSQL, oConn)
             Dim oValue As Object = oCmd.ExecuteScalar
-            Dim sReturn As String = FmtFV(oValue, sDefaulfValue)
+            Dim sReturn As String = FmtFV(oValue, sDefaultValue)
             oCmd.Dispose()
             If pbDB_Debug Then
                 poEx.SaveEvent("DB Debug", sSQL)
@@ -461,7 +461,7 @@ Public Class MsSQL
             Return sReturn
         Catch ex As Exception
             poEx.Show(ex, "ExecuteScalar:SqlClient", "执行查询语句时出错.", sSQL, bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
     Public Function ExecuteScalarEx(ByRef oConn As SqlConnection, ByVal sSQL As String, Optional ByVal sFN01 As String = "", Optional ByRef sFV01 As String = "", Optional ByVal sFN02 As String = "", Optional ByRef sFV02 As String = "", Optional ByVal sFN03 As String = "", Optional ByRef sFV03 As String = "", Optional ByVal sFN04 As String = "", Optional ByRef sFV04 As String = "", Optional ByVal sFN05 As String = "", Optional ByRef sFV05 As String = "", Optional ByVal sFN06 As String = "", Optional ByRef sFV06 As String = "", Optional ByVal sFN07 As String = "", Optional ByRef sFV07 As String = "", Optional ByVal sFN08 As String = "", Optional ByRef sFV08 As String = "", Optional ByVal sFN09 As String = "", Optional ByRef sFV09 As String = "", Optional ByVal bShowException As Boolean = False) As Boolean
@@ -1647,14 +1647,14 @@ Public Class MsSQL
             Return Nothing
         End Try
     End Function
-    Public Function ExecuteScalar(ByRef oConn As OleDbConnection, ByVal sSQL As String, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function ExecuteScalar(ByRef oConn As OleDbConnection, ByVal sSQL As String, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State <> ConnectionState.Open Then
                 ReOpenDB(oConn)
             End If
             Dim oCmd As New OleDbCommand(sSQL, oConn)
             Dim oValue As Object = oCmd.ExecuteScalar
-            Dim sReturn As String = FmtFV(oValue, sDefaulfValue)
+            Dim sReturn As String = FmtFV(oValue, sDefaultValue)
             oCmd.Dispose()
             If pbDB_Debug Then
                 poEx.SaveEvent("DB Debug", sSQL)
@@ -1662,7 +1662,7 @@ Public Class MsSQL
             Return sReturn
         Catch ex As Exception
             poEx.Show(ex, "ExecuteScalar:OleDb", "执行查询语句时出错.", sSQL, bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
     Public Function ExecuteScalarEx(ByRef oConn As OleDbConnection, ByVal sSQL As String, Optional ByVal sFN01 As String = "", Optional ByRef sFV01 As String = "", Optional ByVal sFN02 As String = "", Optional ByRef sFV02 As String = "", Optional ByVal sFN03 As String = "", Optional ByRef sFV03 As String = "", Optional ByVal sFN04 As String = "", Optional ByRef sFV04 As String = "", Optional ByVal sFN05 As String = "", Optional ByRef sFV05 As String = "", Optional ByVal sFN06 As String = "", Optional ByRef sFV06 As String = "", Optional ByVal sFN07 As String = "", Optional ByRef sFV07 As String = "", Optional ByVal sFN08 As String = "", Optional ByRef sFV08 As String = "", Optional ByVal sFN09 As String = "", Optional ByRef sFV09 As String = "", Optional ByVal bShowException As Boolean = False) As Boolean
@@ -2130,14 +2130,14 @@ Public Class MsSQL
             Return Nothing
         End Try
     End Function
-    Public Function ExecuteScalar(ByRef oConn As OdbcConnection, ByVal sSQL As String, Optional ByVal sDefaulfValue As String = "", Optional ByVal bShowException As Boolean = False) As String
+    Public Function ExecuteScalar(ByRef oConn As OdbcConnection, ByVal sSQL As String, Optional ByVal sDefaultValue As String = "", Optional ByVal bShowException As Boolean = False) As String
         Try
             If oConn.State <> ConnectionState.Open Then
                 ReOpenDB(oConn)
             End If
             Dim oCmd As New OdbcCommand(sSQL, oConn)
             Dim oValue As Object = oCmd.ExecuteScalar
-            Dim sReturn As String = FmtFV(oValue, sDefaulfValue)
+            Dim sReturn As String = FmtFV(oValue, sDefaultValue)
             oCmd.Dispose()
             If pbDB_Debug Then
                 poEx.SaveEvent("DB Debug", sSQL)
@@ -2145,7 +2145,7 @@ Public Class MsSQL
             Return sReturn
         Catch ex As Exception
             poEx.Show(ex, "ExecuteScalar:ODBC", "执行查询语句时出错.", sSQL, bShowException, True)
-            Return sDefaulfValue
+            Return sDefaultValue
         End Try
     End Function
     Public Function ExecuteScalarEx(ByRef oConn As OdbcConnection, ByVal sSQL As String, Optional ByVal sFN01 As String = "", Optional ByRef sFV01 As String = "", Optional ByVal sFN02 As String = "", Optional ByRef sFV02 As String = "", Optional ByVal sFN03 As String = "", Optional ByRef sFV03 As String = "", Optional ByVal sFN04 As String = "", Optional ByRef sFV04 As String = "", Optional ByVal sFN05 As String = "", Optional ByRef sFV05 As String = "", Optional ByVal sFN06 As String = "", Optional ByRef sFV06 As String = "", Optional ByVal sFN07 As String = "", Optional ByRef sFV07 As String = "", Optional ByVal sFN08 As String = "", Optional ByRef sFV08 As String = "", Optional ByVal sFN09 As String = "", Optional ByRef sFV09 As String = "", Optional ByVal bShowException As Boolean = False) As Boolean

@@ -211,11 +211,11 @@ Public Class QualanixXML
                     Exit Function
                 End If
 
-                Dim oXElement As XmlNode = oXmlFile.CreateAttribute(sAttributeName, Nothing)
-                oXElement.Value = sValue
+                Dim oXAttribute As XmlNode = oXmlFile.CreateAttribute(sAttributeName, Nothing)
+                oXAttribute.Value = sValue
                 ' Append first removes an attribute of the same name, so a second call leaves
                 ' one attribute holding the newer value.
-                oSelectXNode.Attributes.Append(oXElement)
+                oSelectXNode.Attributes.Append(oXAttribute)
                 oXmlFile.Save(sXmlFile)
                 CreateXmlAttribute = True
             End If
@@ -304,26 +304,26 @@ Public Class QualanixXML
             sXmlFile = FmtPathOfXmlFile(sXmlFile, False)
             If File.Exists(sXmlFile) Then
                 oXmlFile.Load(sXmlFile)
-                Dim sSingleXNode As XmlNode = oXmlFile.SelectSingleNode(sXPath)
+                Dim oSingleXNode As XmlNode = oXmlFile.SelectSingleNode(sXPath)
                 If sAttributeName = "" Then
-                    If sSingleXNode Is Nothing Then
+                    If oSingleXNode Is Nothing Then
                         SetXmlAttribute = False
                         Exit Function
                     End If
                     ' With no attribute name, the value is set as InnerXml of whatever sXPath
                     ' selects. For an element this replaces all its children with the parsed
                     ' markup; for an "@" path it sets that attribute.
-                    sSingleXNode.InnerXml = sValue
+                    oSingleXNode.InnerXml = sValue
                     oXmlFile.Save(sXmlFile)
                     SetXmlAttribute = True
                 Else
-                    If sSingleXNode Is Nothing Then Exit Function
-                    If sSingleXNode.Attributes(sAttributeName) Is Nothing And bCreate Then
+                    If oSingleXNode Is Nothing Then Exit Function
+                    If oSingleXNode.Attributes(sAttributeName) Is Nothing And bCreate Then
                         SetXmlAttribute = CreateXmlAttribute(sXmlFile, sXPath, sAttributeName, sValue, bShowException)
                     Else
                         ' With a missing attribute and bCreate False, the exception here is
                         ' caught and the result stays False.
-                        sSingleXNode.Attributes(sAttributeName).Value = sValue
+                        oSingleXNode.Attributes(sAttributeName).Value = sValue
                         oXmlFile.Save(sXmlFile)
                         SetXmlAttribute = True
                     End If
