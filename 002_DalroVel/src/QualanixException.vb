@@ -198,7 +198,7 @@ Public Class QualanixException
                     Case Else
                         ' oEx.StackTrace is Nothing for an exception that was never thrown, and
                         ' then the stack path is left empty.
-                        System.Windows.Forms.MessageBox.Show("错误信息: " & vbCrLf & "函数名称: " & sTmp & vbCrLf & "错误提示: " & sErrorString & vbCrLf & "错误对象: " & oEx.Source & vbCrLf & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf & "堆栈路径: " & (oEx.StackTrace & "").Trim & vbCrLf & "错误备注: " & sMemo & vbCrLf, Me.psTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                        System.Windows.Forms.MessageBox.Show("错误信息: " & vbCrLf & "函数名称: " & sTmp & vbCrLf & "错误提示: " & sErrorString & vbCrLf & "错误对象: " & oEx.Source & vbCrLf & "错误详情: " & oEx.Message.Trim & vbCrLf & "堆栈路径: " & (oEx.StackTrace & "").Trim & vbCrLf & "错误备注: " & sMemo & vbCrLf, Me.psTitle, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
 
                 End Select
             End If
@@ -248,7 +248,7 @@ Public Class QualanixException
                 sLog = sLog & "函数名称: " & sTmp & vbCrLf
                 sLog = sLog & "错误提示: " & sErrorString & vbCrLf
                 sLog = sLog & "错误对象: " & oEx.Source & vbCrLf
-                sLog = sLog & "错误详情: " & oEx.Message.ToString.Trim & vbCrLf
+                sLog = sLog & "错误详情: " & oEx.Message.Trim & vbCrLf
                 sLog = sLog & "堆栈路径: " & (oEx.StackTrace & "").Trim & vbCrLf
                 sLog = sLog & "错误备注: " & sMemo & vbCrLf
 
@@ -496,8 +496,6 @@ Public Class QualanixException
     ''' <param name="sResultFmt">格式化后结果的日期格式 YYYY-MM-DD HH:NN:SS</param>
     ''' <param name="bShowException">是否显示异常</param>
     Public Function FmtDateTime(Optional ByVal sDateTime As String = "", Optional ByVal bAllowNowTime As Boolean = True, Optional ByVal sResultFmt As String = "YYYY-MM-DD HH:NN:SS", Optional ByVal bShowException As Boolean = False) As String
-
-        Dim sExceptionDateTime As String = sDateTime
         Try
             sDateTime = sDateTime.Replace(".", "-").Trim()
             Dim dtDateTime As DateTime
@@ -552,8 +550,6 @@ Public Class QualanixException
     ''' <param name="sFile">文件</param>
     ''' <param name="bShowException">是否显示异常</param>
     Public Function FileExist(ByVal sFile As String, Optional ByVal bShowException As Boolean = False) As Boolean
-        Dim bResult As Boolean = False
-
         Try
             ' Paths containing any of * ? < > | or a double quote are rejected before the disk is
             ' touched.
@@ -563,13 +559,7 @@ Public Class QualanixException
 
             sFile = Me.FmtPath(sFile)
 
-            If Not IO.File.Exists(sFile) Then
-                bResult = False
-            Else
-                bResult = True
-            End If
-
-            Return bResult
+            Return IO.File.Exists(sFile)
         Catch ex As Exception
             Me.Show(ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "检测文件是否存在时出错", , bShowException, True)
             Return False

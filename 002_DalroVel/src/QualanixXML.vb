@@ -142,7 +142,7 @@ Public Class QualanixXML
             Else
                 ' InnerText joins the text of all descendants. Selecting "DB" in the file from
                 ' CreateDBXML returns "SqlClient(local)0sa00".
-                GetXmlElement = oXNode.InnerText.ToString()
+                GetXmlElement = oXNode.InnerText
             End If
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodBase.GetCurrentMethod.Name, "读取XML文件中指定节点的值时出错：" & sXmlFile, "", bShowException, True)
@@ -272,7 +272,7 @@ Public Class QualanixXML
                     If oXmlXNode.Attributes(sAttributeName) Is Nothing Then
                         GetXmlAttribute = sDefaultValue
                     Else
-                        GetXmlAttribute = oXmlXNode.Attributes(sAttributeName).Value.ToString()
+                        GetXmlAttribute = oXmlXNode.Attributes(sAttributeName).Value
                     End If
                 Else
                     ' Without an attribute name, the path must select the attribute itself, as
@@ -281,7 +281,7 @@ Public Class QualanixXML
                     ' InnerXml gives the escaped form, so a value a&b comes back as a&amp;b,
                     ' unlike the Value read above.
                     If sXPath.IndexOf("@") >= 0 Then
-                        GetXmlAttribute = oXmlXNode.InnerXml().ToString()
+                        GetXmlAttribute = oXmlXNode.InnerXml
                     Else
                         GetXmlAttribute = sDefaultValue
                     End If
