@@ -41,7 +41,7 @@ Friend Class Frm_DB_MsSQL_Backup
 
             '读取数据库配置信息并填写相关项
             Dim sValue As String = Mod_Gen.poXML.GetXmlElement(Mod_DB.psDB_ConfigFile, "/DB/Bak_SaveBackupConfig", "0", False)
-            ' A missing or "0" Bak_SaveBackupConfig leaves the loop early through Exit Try, so the
+            ' A missing or "0" Bak_SaveBackupConfig leaves early through Exit Try, so the
             ' form keeps the defaults set above and none of the saved values are loaded.
             If sValue = "0" Then
                 Me.chkSaveBackupConfig.Checked = False

@@ -26,7 +26,6 @@ Module Mod_DB
         End If
     End Function
 
-    '格式化数据库配置文件并返回使用的配置文件
     Friend pbDB_LockDriver As Boolean = False
     Friend psDB_DriverList As String = ""
     ''' <summary>
@@ -39,6 +38,7 @@ Module Mod_DB
     ''' </summary>
     Friend psDB_Driver As String = "SqlClient"
 
+    '格式化数据库配置文件并返回使用的配置文件
     ''' <summary>
     ''' Resolves where the config file lives. Web models ("BS", "B/S", "WEB") use App_Data, and all
     ''' others use the application folder.
@@ -91,7 +91,6 @@ Module Mod_DB
 
     End Function
 
-    '获取sql命令
     Friend psDB_ConfigFile As String
     Friend psDB_ConnectionString As String
     Friend psDB_ServerName As String
@@ -118,6 +117,7 @@ Module Mod_DB
     Friend pbDB_Bak_Compression As Boolean = True
     Friend pbDB_Bak_OverWrite As Boolean = True
 
+    '获取sql命令
     Friend Function GetSqlCommand(ByVal sSQL As String) As String
         Dim sCmd As String = ""
 
