@@ -38,7 +38,7 @@ namespace RenmeBex
             tableLayoutPanel3 = new TableLayoutPanel();
             tableLayoutPanel5 = new TableLayoutPanel();
             label1 = new Label();
-            txtSuplier = new TextBox();
+            txtSupplier = new TextBox();
             label3 = new Label();
             cbbBrowser = new ComboBox();
             tableLayoutPanel6 = new TableLayoutPanel();
@@ -53,7 +53,7 @@ namespace RenmeBex
             cbbSortBy = new ComboBox();
             cbbSortField = new ComboBox();
             label6 = new Label();
-            npdPuaseTime = new NumericUpDown();
+            npdPauseTime = new NumericUpDown();
             label11 = new Label();
             label12 = new Label();
             tableLayoutPanel8 = new TableLayoutPanel();
@@ -90,7 +90,7 @@ namespace RenmeBex
             tableLayoutPanel5.SuspendLayout();
             tableLayoutPanel6.SuspendLayout();
             tableLayoutPanel7.SuspendLayout();
-            ((System.ComponentModel.ISupportInitialize)npdPuaseTime).BeginInit();
+            ((System.ComponentModel.ISupportInitialize)npdPauseTime).BeginInit();
             tableLayoutPanel8.SuspendLayout();
             tableLayoutPanel4.SuspendLayout();
             tabControl1.SuspendLayout();
@@ -163,7 +163,7 @@ namespace RenmeBex
             tableLayoutPanel5.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 80F));
             tableLayoutPanel5.ColumnStyles.Add(new ColumnStyle(SizeType.Absolute, 120F));
             tableLayoutPanel5.Controls.Add(label1, 0, 0);
-            tableLayoutPanel5.Controls.Add(txtSuplier, 1, 0);
+            tableLayoutPanel5.Controls.Add(txtSupplier, 1, 0);
             tableLayoutPanel5.Controls.Add(label3, 3, 0);
             tableLayoutPanel5.Controls.Add(cbbBrowser, 4, 0);
             tableLayoutPanel5.Dock = DockStyle.Fill;
@@ -186,14 +186,14 @@ namespace RenmeBex
             label1.TabIndex = 0;
             label1.Text = "供应商ID/名称：";
             // 
-            // txtSuplier
+            // txtSupplier
             // 
-            txtSuplier.Dock = DockStyle.Fill;
-            txtSuplier.Font = new Font("微软雅黑", 12F);
-            txtSuplier.Location = new Point(123, 3);
-            txtSuplier.Name = "txtSuplier";
-            txtSuplier.Size = new Size(491, 29);
-            txtSuplier.TabIndex = 0;
+            txtSupplier.Dock = DockStyle.Fill;
+            txtSupplier.Font = new Font("微软雅黑", 12F);
+            txtSupplier.Location = new Point(123, 3);
+            txtSupplier.Name = "txtSupplier";
+            txtSupplier.Size = new Size(491, 29);
+            txtSupplier.TabIndex = 0;
             // 
             // label3
             // 
@@ -318,7 +318,7 @@ namespace RenmeBex
             tableLayoutPanel7.Controls.Add(cbbSortBy, 9, 0);
             tableLayoutPanel7.Controls.Add(cbbSortField, 8, 0);
             tableLayoutPanel7.Controls.Add(label6, 7, 0);
-            tableLayoutPanel7.Controls.Add(npdPuaseTime, 4, 0);
+            tableLayoutPanel7.Controls.Add(npdPauseTime, 4, 0);
             tableLayoutPanel7.Controls.Add(label11, 3, 0);
             tableLayoutPanel7.Controls.Add(label12, 5, 0);
             tableLayoutPanel7.Dock = DockStyle.Fill;
@@ -382,16 +382,16 @@ namespace RenmeBex
             label6.TabIndex = 0;
             label6.Text = "排序：";
             // 
-            // npdPuaseTime
+            // npdPauseTime
             // 
-            npdPuaseTime.Dock = DockStyle.Fill;
-            npdPuaseTime.Font = new Font("微软雅黑", 12F);
-            npdPuaseTime.Increment = new decimal(new int[] { 5, 0, 0, 0 });
-            npdPuaseTime.Location = new Point(353, 3);
-            npdPuaseTime.Maximum = new decimal(new int[] { 60, 0, 0, 0 });
-            npdPuaseTime.Name = "npdPuaseTime";
-            npdPuaseTime.Size = new Size(64, 29);
-            npdPuaseTime.TabIndex = 1;
+            npdPauseTime.Dock = DockStyle.Fill;
+            npdPauseTime.Font = new Font("微软雅黑", 12F);
+            npdPauseTime.Increment = new decimal(new int[] { 5, 0, 0, 0 });
+            npdPauseTime.Location = new Point(353, 3);
+            npdPauseTime.Maximum = new decimal(new int[] { 60, 0, 0, 0 });
+            npdPauseTime.Name = "npdPauseTime";
+            npdPauseTime.Size = new Size(64, 29);
+            npdPauseTime.TabIndex = 1;
             // 
             // label11
             // 
@@ -771,7 +771,7 @@ namespace RenmeBex
             tableLayoutPanel6.PerformLayout();
             tableLayoutPanel7.ResumeLayout(false);
             tableLayoutPanel7.PerformLayout();
-            ((System.ComponentModel.ISupportInitialize)npdPuaseTime).EndInit();
+            ((System.ComponentModel.ISupportInitialize)npdPauseTime).EndInit();
             tableLayoutPanel8.ResumeLayout(false);
             tableLayoutPanel8.PerformLayout();
             tableLayoutPanel4.ResumeLayout(false);
@@ -795,7 +795,7 @@ namespace RenmeBex
         private TableLayoutPanel tableLayoutPanel4;
         private TableLayoutPanel tableLayoutPanel5;
         private Label label1;
-        private TextBox txtSuplier;
+        private TextBox txtSupplier;
         private TableLayoutPanel tableLayoutPanel6;
         private RadioButton rbtnPricePercent;
         private RadioButton rbtnPriceSuggested;
@@ -831,7 +831,7 @@ namespace RenmeBex
         private CheckBox chkLoginType;
         private Label label11;
         private Label label12;
-        private NumericUpDown npdPuaseTime;
+        private NumericUpDown npdPauseTime;
         private TabControl tabControl1;
         private TabPage tabPage1;
         private TabPage tabPage2;

@@ -39,7 +39,7 @@ namespace RenmeBex
         private string psVersion = "";
 
         private IWebDriver oDriver;
-        private string psSuplier = "";//供应商ID或名称
+        private string psSupplier = "";//供应商ID或名称
         private string psKeywords = "";//
         private int piBeginPage=1;//铺货开始页面
         private int piBeginNumber=1;//铺货开始产品
@@ -51,9 +51,9 @@ namespace RenmeBex
         private int piLoginType = 0;//0:普通密码登录1:手机扫码登录
         private int piWindowHandles = 0;
         private string psDouDian_LoginUrl = "https://fxg.jinritemai.com/login/common";//抖店登录页面
-        private string psDouDian_PuHuoUrl1 = "https://fxg.jinritemai.com/ffa/distribution-selected/?from=ddpc.menu";//进源头好货页面
-        private string psDouDian_PuHuoUrl2 = "https://fxg.jinritemai.com/ffa/distribution-selected/shopDetail?from=no_from-shopDetail&supplierId=";//进供应商页面
-        private string psDouDian_PuHuoUrl3 = "https://fxg.jinritemai.com/ffa/distribution-selected/search?searchKey=";//进搜索页面
+        private string psDouDian_SourceUrl = "https://fxg.jinritemai.com/ffa/distribution-selected/?from=ddpc.menu";//进源头好货页面
+        private string psDouDian_SupplierUrl = "https://fxg.jinritemai.com/ffa/distribution-selected/shopDetail?from=no_from-shopDetail&supplierId=";//进供应商页面
+        private string psDouDian_SearchUrl = "https://fxg.jinritemai.com/ffa/distribution-selected/search?searchKey=";//进搜索页面
         private bool pbExitPuHuo = false;//是否退出铺货
         private string psWebSiteUrl = "http://www.vendor.example/go.aspx?id=DouDianAssistant.OfficialWebsite";//官方网站
         private string psHelp1Url = "http://www.vendor.example/go.aspx?id=DouDianAssistant.Help1";//帮助说明
@@ -308,22 +308,22 @@ namespace RenmeBex
                     //读取Config.ini文件的内容
                     IniData oData = parser.ReadFile(psConfigFile, System.Text.Encoding.UTF8);//与 WriteConfig 写入的编码一致
                     //获取[qualanix]下面的配置值
-                    string sSuplier = oData["qualanix"]["suplier"];
+                    string sSupplier = oData["qualanix"]["suplier"];
                     //将获取到的值显示在页面文本框中
-                    txtSuplier.Text = sSuplier;
+                    txtSupplier.Text = sSupplier;
                     string sBrowser = oData["qualanix"]["browser"];
                     cbbBrowser.Text = sBrowser;
                     string sKeywords = oData["qualanix"]["keywords"];
                     txtKeywords.Text = sKeywords;
-                    int iPuaseTime = 0;
-                    npdPuaseTime.Text = "0";
-                    string sPuaseTime = oData["qualanix"]["pausetime"];
-                    if (IsNumeric(sPuaseTime))
+                    int iPauseTime = 0;
+                    npdPauseTime.Text = "0";
+                    string sPauseTime = oData["qualanix"]["pausetime"];
+                    if (IsNumeric(sPauseTime))
                     {
-                        iPuaseTime = int.Parse(sPuaseTime);
-                        if (iPuaseTime >= 0 && iPuaseTime <= 60)
+                        iPauseTime = int.Parse(sPauseTime);
+                        if (iPauseTime >= 0 && iPauseTime <= 60)
                         {
-                            npdPuaseTime.Text = sPuaseTime;
+                            npdPauseTime.Text = sPauseTime;
                         }
                     }
                     cbbSortField.Items.Clear();
@@ -408,10 +408,10 @@ namespace RenmeBex
             {
                 FileIniDataParser parser = new FileIniDataParser();
                 IniData oData = new IniData();
-                oData["qualanix"]["suplier"] = txtSuplier.Text;
+                oData["qualanix"]["suplier"] = txtSupplier.Text;
                 oData["qualanix"]["browser"] = cbbBrowser.Text;
                 oData["qualanix"]["keywords"] = txtKeywords.Text;
-                oData["qualanix"]["pausetime"] = npdPuaseTime.Text;
+                oData["qualanix"]["pausetime"] = npdPauseTime.Text;
                 oData["qualanix"]["sortfield"] = cbbSortField.Text;
                 oData["qualanix"]["sortby"] = cbbSortBy.Text;
                 oData["qualanix"]["beginpage"] = txtBeginPage.Text;
@@ -455,10 +455,10 @@ namespace RenmeBex
             {
                 if (System.IO.File.Exists(psUpdateConfigFile))
                 {
-                    var psLocalVersion = poXML.GetXmlElement(psUpdateConfigFile, "/Config/Update/Version");
-                    var psNewConfigUrl = poXML.GetXmlElement(psUpdateConfigFile, "/Config/Update/NewUpdateConfigFile");
-                    var psNewVersion = poXML.GetXmlElement(gen.UrlAddParameter(psNewConfigUrl, "t=" + DateTime.Now.ToString("yyyyMMddHHmmss"), false), "/Config/Update/Version");
-                    if (!psLocalVersion.Contains(psNewVersion))
+                    var sLocalVersion = poXML.GetXmlElement(psUpdateConfigFile, "/Config/Update/Version");
+                    var sNewConfigUrl = poXML.GetXmlElement(psUpdateConfigFile, "/Config/Update/NewUpdateConfigFile");
+                    var sNewVersion = poXML.GetXmlElement(gen.UrlAddParameter(sNewConfigUrl, "t=" + DateTime.Now.ToString("yyyyMMddHHmmss"), false), "/Config/Update/Version");
+                    if (!sLocalVersion.Contains(sNewVersion))
                     {
                         string sUpdateApp = "Update.exe";
                         if (System.IO.File.Exists(sUpdateApp))
@@ -619,9 +619,9 @@ namespace RenmeBex
             try
             {
                 //供应商ID或名称****************************
-                psSuplier = txtSuplier.Text.Trim();
+                psSupplier = txtSupplier.Text.Trim();
                 psKeywords = txtKeywords.Text.Trim();
-                if (IsNullOrEmpty(psSuplier) && IsNullOrEmpty(psKeywords))
+                if (IsNullOrEmpty(psSupplier) && IsNullOrEmpty(psKeywords))
                 {
                     Activate();
                     if (MessageBox.Show("您既没有填写供应商，也没有填写搜索关键字，这样会导致商品页是源头好货的所有商品，我们不建议您这样操作，请确认是否要继续。", psTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) == DialogResult.No)
@@ -756,9 +756,9 @@ namespace RenmeBex
                 }
                 pbIsPuHuoing = true;
                 IWebElement oElement;
-                if (IsNullOrEmpty(psSuplier))//打开源头好货铺货页面
+                if (IsNullOrEmpty(psSupplier))//打开源头好货铺货页面
                 {
-                    oDriver.Navigate().GoToUrl(psDouDian_PuHuoUrl1);
+                    oDriver.Navigate().GoToUrl(psDouDian_SourceUrl);
                     DisplayLog("进入源头好货页面");
                     await Task.Delay(6000);
                     oElement = GetElement(SelectorType.XPath, "//button[@type=\"button\"]/span[text()=\"我知道了\"]", true);
@@ -769,15 +769,15 @@ namespace RenmeBex
                     }
 
                 }
-                else if(IsNumeric(psSuplier))//指定供应商ID
+                else if(IsNumeric(psSupplier))//指定供应商ID
                 {
-                    oDriver.Navigate().GoToUrl(psDouDian_PuHuoUrl2 + psSuplier);
-                    DisplayLog("进入供应商店铺：" + psSuplier);
+                    oDriver.Navigate().GoToUrl(psDouDian_SupplierUrl + psSupplier);
+                    DisplayLog("进入供应商店铺：" + psSupplier);
                     await Task.Delay(6000);
                 }
                 else//指定供应商名称
                 {
-                    oDriver.Navigate().GoToUrl(psDouDian_PuHuoUrl3 + psSuplier);
+                    oDriver.Navigate().GoToUrl(psDouDian_SearchUrl + psSupplier);
                     await Task.Delay(5000);
                     oElement = GetElement(SelectorType.XPath, "//button[@type=\"button\"]/span[text()=\"我知道了\"]", true);
                     if (oElement != null)
@@ -793,14 +793,14 @@ namespace RenmeBex
                         oElement = GetElement(SelectorType.XPath, "//button[@type=\"button\"]/span[text()=\"进店\"]", true);
                         if(oElement != null)
                         {
-                            DisplayLog("找到供应商：" + psSuplier + "，并进入店铺。");
+                            DisplayLog("找到供应商：" + psSupplier + "，并进入店铺。");
                             piWindowHandles = 1;
                             oElement.Click();
                             await Task.Delay(5000);
                         }
                         else
                         {
-                            DisplayLog("没有找到供应商：" + psSuplier);
+                            DisplayLog("没有找到供应商：" + psSupplier);
                             pbIsPuHuoing = false;
                             return;
                         }
@@ -821,13 +821,13 @@ namespace RenmeBex
                         await Task.Delay(3000);
                     }
                 }
-                string strPuaseTime = npdPuaseTime.Text;//页面加载等待时间
-                if (IsNumeric(strPuaseTime))
+                string strPauseTime = npdPauseTime.Text;//页面加载等待时间
+                if (IsNumeric(strPauseTime))
                 {
-                    int iPuaseTime = int.Parse(strPuaseTime);
-                    if (iPuaseTime > 0)
+                    int iPauseTime = int.Parse(strPauseTime);
+                    if (iPauseTime > 0)
                     {
-                        await Task.Delay(iPuaseTime * 1000);
+                        await Task.Delay(iPauseTime * 1000);
                     }
                 }
                 if (!IsNullOrEmpty(psSortField) && !IsNullOrEmpty(psSortBy))

@@ -30,11 +30,11 @@ namespace RenmeBex.Tests
         }
 
         /// <summary>Opens the program, fills the form and opens the browser on the shop's login page.</summary>
-        static FormMain OpenBrowser(string sSuplier, string sQuantity, bool bScanLogin = false)
+        static FormMain OpenBrowser(string sSupplier, string sQuantity, bool bScanLogin = false)
         {
             var f = Open();
             Find<ComboBox>(f, "cbbBrowser").SelectedItem = "Chrome";
-            Find<TextBox>(f, "txtSuplier").Text = sSuplier;
+            Find<TextBox>(f, "txtSupplier").Text = sSupplier;
             Find<TextBox>(f, "txtQuantity").Text = sQuantity;
             Find<RadioButton>(f, "rbtnPricePercent").Checked = true;
             Find<TextBox>(f, "txtPercent").Text = "15";
@@ -140,7 +140,7 @@ namespace RenmeBex.Tests
                     Assert.True(Ui.WaitFor(() => !(bool)Get(f, "pbIsPuHuoing"), 300));
                     Assert.True(Ui.WaitFor(() => Log(f).Contains("收到停止铺货指令，铺货中止。"), 5));
                     Assert.Equal("[{\"id\": 1, \"title\": \"商品一\", \"prices\": [\"11.5\"]}]", Shop("/api/published"));
-                    Find<TextBox>(f, "txtSuplier").Text = "2001";
+                    Find<TextBox>(f, "txtSupplier").Text = "2001";
                     Find<TextBox>(f, "txtBeginNumber").Text = "2";
                     Find<TextBox>(f, "txtQuantity").Text = "2";
                     Distribute(f);

@@ -77,7 +77,7 @@ namespace RenmeBex.Tests
                     Assert.Equal(psBuyUrl, Get(f, "psBuyUrl"));
                     Assert.Equal("http://127.0.0.1:8702/sls/key.aspx", Get(f, "psSlsUrl"));
                     Assert.Equal(new[] { "12345", "Chrome", "茶杯", "0", "价格", "排序方式", "1", "3", "0", "15" },
-                        new[] { "txtSuplier", "cbbBrowser", "txtKeywords", "npdPuaseTime", "cbbSortField", "cbbSortBy", "txtBeginPage", "txtBeginNumber", "txtQuantity", "txtPercent" }
+                        new[] { "txtSupplier", "cbbBrowser", "txtKeywords", "npdPauseTime", "cbbSortField", "cbbSortBy", "txtBeginPage", "txtBeginNumber", "txtQuantity", "txtPercent" }
                             .Select(s => Find<Control>(f, s).Text).ToArray());
                     Assert.True(Find<RadioButton>(f, "rbtnPricePercent").Checked);
                     Assert.True(Find<CheckBox>(f, "chkLoginType").Checked);
