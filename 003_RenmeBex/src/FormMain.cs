@@ -987,7 +987,7 @@ namespace RenmeBex
                         if (oElement != null)
                         {
                             oElement.SendKeys(iPage.ToString());
-                            //3.模拟Enter来提交表单，跳页到指定页数
+                            //模拟Enter来提交表单，跳页到指定页数
                             oElement.SendKeys(OpenQA.Selenium.Keys.Enter);
                             DisplayLog(string.Format("跳转至第 {0} 页。", iPage));
                             await Task.Delay(3000);
@@ -1096,8 +1096,7 @@ namespace RenmeBex
                             oElement = GetElement(SelectorType.XPath, "//span[@title=\"自定义价格\"]", true);
                             if (oElement != null)
                             {
-                                var t = (IJavaScriptExecutor)oDriver;
-                                t.ExecuteScript("arguments[0].scrollIntoView();", oElement);
+                                ((IJavaScriptExecutor)oDriver).ExecuteScript("arguments[0].scrollIntoView();", oElement);
                                 oElement.Click();
                                 await Task.Delay(500);
                                     if (piPriceType == PriceType.Percent)//按加价比例
@@ -1622,10 +1621,7 @@ namespace RenmeBex
             try
             {
                 FormLog formLog = new FormLog();
-                if (formLog != null)
-                {
-                    formLog.Show();
-                }
+                formLog.Show();
             }
             catch (Exception ex)
             {
