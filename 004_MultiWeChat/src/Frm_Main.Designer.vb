@@ -25,7 +25,7 @@ Partial Class Frm_Main
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Frm_Main))
         Me.ssStatusBar = New System.Windows.Forms.StatusStrip()
         Me.tsslPoweredBy = New System.Windows.Forms.ToolStripStatusLabel()
-        Me.tsslEmail = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.tsslBuy = New System.Windows.Forms.ToolStripStatusLabel()
         Me.tsslVersion = New System.Windows.Forms.ToolStripStatusLabel()
         Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel()
         Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel()
@@ -43,7 +43,7 @@ Partial Class Frm_Main
         'ssStatusBar
         '
         Me.ssStatusBar.Font = New System.Drawing.Font("微软雅黑", 9.0!)
-        Me.ssStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslPoweredBy, Me.tsslEmail, Me.tsslVersion})
+        Me.ssStatusBar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.tsslPoweredBy, Me.tsslBuy, Me.tsslVersion})
         Me.ssStatusBar.Location = New System.Drawing.Point(0, 205)
         Me.ssStatusBar.Name = "ssStatusBar"
         Me.ssStatusBar.Size = New System.Drawing.Size(528, 30)
@@ -60,15 +60,15 @@ Partial Class Frm_Main
         Me.tsslPoweredBy.Text = "Powered By: Sample Works"
         Me.tsslPoweredBy.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
         '
-        'tsslEmail
+        'tsslBuy
         '
-        Me.tsslEmail.AutoSize = False
-        Me.tsslEmail.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
-        Me.tsslEmail.IsLink = True
-        Me.tsslEmail.LinkBehavior = System.Windows.Forms.LinkBehavior.NeverUnderline
-        Me.tsslEmail.Name = "tsslEmail"
-        Me.tsslEmail.Size = New System.Drawing.Size(170, 25)
-        Me.tsslEmail.Text = "购买 或 续期"
+        Me.tsslBuy.AutoSize = False
+        Me.tsslBuy.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Left
+        Me.tsslBuy.IsLink = True
+        Me.tsslBuy.LinkBehavior = System.Windows.Forms.LinkBehavior.NeverUnderline
+        Me.tsslBuy.Name = "tsslBuy"
+        Me.tsslBuy.Size = New System.Drawing.Size(170, 25)
+        Me.tsslBuy.Text = "购买 或 续期"
         '
         'tsslVersion
         '
@@ -201,7 +201,7 @@ Partial Class Frm_Main
     End Sub
     Friend WithEvents ssStatusBar As System.Windows.Forms.StatusStrip
     Friend WithEvents tsslPoweredBy As System.Windows.Forms.ToolStripStatusLabel
-    Friend WithEvents tsslEmail As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents tsslBuy As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents tsslVersion As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
     Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel

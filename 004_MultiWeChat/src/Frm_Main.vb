@@ -223,7 +223,7 @@ Public Class Frm_Main
         Return oUri.Scheme = Uri.UriSchemeHttp OrElse oUri.Scheme = Uri.UriSchemeHttps
     End Function
 
-    Private Sub tsslEmail_Click(sender As Object, e As EventArgs) Handles tsslEmail.Click
+    Private Sub tsslBuy_Click(sender As Object, e As EventArgs) Handles tsslBuy.Click
         Try
             Buy()
         Catch ex As Exception

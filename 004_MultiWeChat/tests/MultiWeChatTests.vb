@@ -115,7 +115,7 @@ Public Class MultiWeChatTests
                    Folder("2")
                    Using f As MainForm = Open()
                        Ui.Opened.Clear()
-                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslBuy").PerformClick()
                        Dim gen As DalroVel.GF = CType(Field(f, "gen").GetValue(f), DalroVel.GF)
                        Dim sPwd As String = CStr(Field(f, "psPwd").GetValue(f))
                        Dim sUrl As New Uri(Ui.Opened.Single())
@@ -127,7 +127,7 @@ Public Class MultiWeChatTests
                    Folder("2", "file:///etc/passwd")
                    Using f As MainForm = Open()
                        Ui.Opened.Clear()
-                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslEmail").PerformClick()
+                       Ui.Find(Of StatusStrip)(f, "ssStatusBar").Items("tsslBuy").PerformClick()
                        Assert.Empty(Ui.Opened)
                    End Using
                End Sub)
