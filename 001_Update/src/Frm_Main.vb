@@ -607,8 +607,6 @@ Public Class Frm_Main
                 End If
                 Application.DoEvents()
             Loop
-            objMyFile.Close()
-            objFileStream.Close()
             bReturn = True
         Catch ex As Exception
             poEx.Show(ex, System.Reflection.MethodBase.GetCurrentMethod().Name, "下载文件[" & sURL & "]时出错", "", False, True)
