@@ -754,7 +754,6 @@ namespace RenmeBex
                 {
                     piLoginType = 1;
                 }
-                pbIsPuHuoing = true;
                 IWebElement oElement;
                 if (IsNullOrEmpty(psSupplier))//打开源头好货铺货页面
                 {
